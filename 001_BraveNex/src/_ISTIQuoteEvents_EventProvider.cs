@@ -9,7 +9,7 @@ namespace BraveNex {
     /// container passed to the constructor. Each subscribed delegate gets its own sink helper and
     /// its own Advise cookie, so one COM connection exists per handler rather than per event.
     /// </summary>
-    internal sealed class _ISTIQuoteEvents_EventProvider : _ISTIQuoteEvents_Event, IDisposable {
+    internal sealed partial class _ISTIQuoteEvents_EventProvider : _ISTIQuoteEvents_Event, IDisposable {
         
         /// <summary>
         /// Set once by the constructor and never changed. Init looks up the event connection point
