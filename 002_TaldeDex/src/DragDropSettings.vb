@@ -136,14 +136,14 @@ Public Class DragDropSettings
 
     Private Sub DragDropSettings_Activated(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Activated
 
-        ExcelHandle.strFormThatLostFocus = ""
+        RtdGlobal.ExcelHandle.strFormThatLostFocus = ""
 
     End Sub
 
     Private Sub DragDropSettings_Deactivate(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Deactivate
 
         ' This must match the key used with cCurrentForms. Activated clears it again.
-        ExcelHandle.strFormThatLostFocus = "formDragDropSettings"
+        RtdGlobal.ExcelHandle.strFormThatLostFocus = "formDragDropSettings"
 
     End Sub
 End Class

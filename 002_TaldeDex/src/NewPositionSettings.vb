@@ -68,7 +68,7 @@ Public Class NewPositionSettings
                 Try
                     ' Range is called only to test the address; Excel throws for text it cannot
                     ' parse, and the returned range is discarded.
-                    Dim rTestRange As Microsoft.Office.Interop.Excel.Range = ExcelHandle.Worksheet.Range(textboxCustomCell.Text)
+                    Dim rTestRange As Microsoft.Office.Interop.Excel.Range = RtdGlobal.ExcelHandle.Worksheet.Range(textboxCustomCell.Text)
                 Catch ex As Exception
                     MsgBox("The custom cell you have entered is not valid.", MsgBoxStyle.Exclamation)
                     textboxCustomCell.Focus()
@@ -88,25 +88,25 @@ Public Class NewPositionSettings
     End Sub
 
     Private Sub textboxCustomCell_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles textboxCustomCell.GotFocus
-        ExcelHandle.bNewPosSetingsCustomCellFocus = True
+        RtdGlobal.ExcelHandle.bNewPosSetingsCustomCellFocus = True
     End Sub
 
     Private Sub textboxCustomCell_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles textboxCustomCell.LostFocus
         ' When the whole form loses focus, Deactivate has already stored this form's name, so the
         ' flag stays True; only a focus move inside the form clears it. This relies on Deactivate
         ' running before LostFocus.
-        If ExcelHandle.strFormThatLostFocus <> "formNewPositionSettings" Then
-            ExcelHandle.bNewPosSetingsCustomCellFocus = False
+        If RtdGlobal.ExcelHandle.strFormThatLostFocus <> "formNewPositionSettings" Then
+            RtdGlobal.ExcelHandle.bNewPosSetingsCustomCellFocus = False
         End If
     End Sub
 
     Private Sub NewPositionSettings_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Activated
         ' Clearing the name lets later focus moves within the form reset the custom-cell flag.
-        ExcelHandle.strFormThatLostFocus = ""
+        RtdGlobal.ExcelHandle.strFormThatLostFocus = ""
     End Sub
 
     Private Sub NewPositionSettings_Deactivate(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Deactivate
-        ExcelHandle.strFormThatLostFocus = "formNewPositionSettings"
+        RtdGlobal.ExcelHandle.strFormThatLostFocus = "formNewPositionSettings"
     End Sub
 
     Private Sub NewPositionSettings_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load

@@ -12,7 +12,7 @@ Partial Class PositionLink
 
         'If bCallExcelOnConnect is true, call OnPositionLinkConnect in ExcelHandle module
         If bCallExcelOnConnect = True Then
-            ExcelHandle.OnPositionLinkConnect()
+            RtdGlobal.ExcelHandle.OnPositionLinkConnect()
         End If
     End Sub
 

@@ -60,14 +60,14 @@ Public Class PositionLink
         Next
 
         'Set textboxPositionLinkCellRange.Text to Excel's current selection's address
-        rangeInfo = CType(ExcelHandle.ExcelApp.Selection, Range)
+        rangeInfo = CType(RtdGlobal.ExcelHandle.ExcelApp.Selection, Range)
         textboxPositionLinkCellRange.Text = rangeInfo.Address(System.Reflection.Missing.Value, System.Reflection.Missing.Value, XlReferenceStyle.xlA1, System.Reflection.Missing.Value, System.Reflection.Missing.Value)
 
         'Set textboxPositionLinkPasteCell.Text to address of Excel's current active cell
-        rangeInfo = CType(ExcelHandle.ExcelApp.Selection, Range)
+        rangeInfo = CType(RtdGlobal.ExcelHandle.ExcelApp.Selection, Range)
         ' ActiveCell is a single cell inside the selection. With A1:B5 selected from A1, this
         ' gives "$A$1".
-        textboxPositionLinkPasteCell.Text = ExcelHandle.ExcelApp.ActiveCell.Address(System.Reflection.Missing.Value, System.Reflection.Missing.Value, XlReferenceStyle.xlA1, System.Reflection.Missing.Value, System.Reflection.Missing.Value)
+        textboxPositionLinkPasteCell.Text = RtdGlobal.ExcelHandle.ExcelApp.ActiveCell.Address(System.Reflection.Missing.Value, System.Reflection.Missing.Value, XlReferenceStyle.xlA1, System.Reflection.Missing.Value, System.Reflection.Missing.Value)
 
         'Set userform object's properties from stored settings
         If bPositionLinkHeaders = True Then
@@ -166,7 +166,7 @@ Public Class PositionLink
             ' made. Both addresses are checked before any stored setting changes, so bad input
             ' leaves the saved settings untouched. The cell range is checked even when "Get all"
             ' is chosen.
-            rangeItem = CType(ExcelHandle.Worksheet, _Worksheet).Range(textboxPositionLinkCellRange.Text)
+            rangeItem = CType(RtdGlobal.ExcelHandle.Worksheet, _Worksheet).Range(textboxPositionLinkCellRange.Text)
         Catch err As Exception
             MsgBox("The cell range you have entered for the location" & ControlChars.CrLf &
                 "of the symbol/account information is invalid.", MsgBoxStyle.Exclamation)
@@ -175,7 +175,7 @@ Public Class PositionLink
 
         'Make sure paste cell is valid
         Try
-            rangeTarget = CType(ExcelHandle.Worksheet, _Worksheet).Range(textboxPositionLinkPasteCell.Text)
+            rangeTarget = CType(RtdGlobal.ExcelHandle.Worksheet, _Worksheet).Range(textboxPositionLinkPasteCell.Text)
         Catch err As Exception
             MsgBox("The cell you have entered for the insertion point" & ControlChars.CrLf &
                 "of the position data is invalid.", MsgBoxStyle.Exclamation)
@@ -225,38 +225,38 @@ Public Class PositionLink
 
     Private Sub textboxPositionLinkCellRange_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles textboxPositionLinkCellRange.GotFocus
         'Set bPositionLinkCellRangeFocus in ExcelHandle to true
-        ExcelHandle.bPositionLinkCellRangeFocus = True
+        RtdGlobal.ExcelHandle.bPositionLinkCellRangeFocus = True
     End Sub
 
     Private Sub textboxPositionLinkCellRange_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles textboxPositionLinkCellRange.LostFocus
         'Make sure user did not select cell through userform and onto the speadsheet
         'Set bPositionLinkCellRangeFocus in ExcelHandle to false
-        If ExcelHandle.strFormThatLostFocus <> "formPositionLink" Then
-            ExcelHandle.bPositionLinkCellRangeFocus = False
+        If RtdGlobal.ExcelHandle.strFormThatLostFocus <> "formPositionLink" Then
+            RtdGlobal.ExcelHandle.bPositionLinkCellRangeFocus = False
         End If
     End Sub
 
     Private Sub textboxPositionLinkPasteCell_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles textboxPositionLinkPasteCell.GotFocus
         'Set bPositionLinkPasteCellFocus in ExcelHandle to true
-        ExcelHandle.bPositionLinkPasteCellFocus = True
+        RtdGlobal.ExcelHandle.bPositionLinkPasteCellFocus = True
     End Sub
 
     Private Sub textboxPositionLinkPasteCell_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles textboxPositionLinkPasteCell.LostFocus
         'Make sure user did not select cell through userform and onto the speadsheet
         'Set bPositionLinkPasteCellFocus in ExcelHandle to false
-        If ExcelHandle.strFormThatLostFocus <> "formPositionLink" Then
-            ExcelHandle.bPositionLinkPasteCellFocus = False
+        If RtdGlobal.ExcelHandle.strFormThatLostFocus <> "formPositionLink" Then
+            RtdGlobal.ExcelHandle.bPositionLinkPasteCellFocus = False
         End If
     End Sub
 
     Private Sub PositionLink_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Activated
         'Set strFormThatLostFocus in ExcelHandle to an empty string
-        ExcelHandle.strFormThatLostFocus = ""
+        RtdGlobal.ExcelHandle.strFormThatLostFocus = ""
     End Sub
 
     Private Sub PositionLink_Deactivate(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Deactivate
         'Set strFormThatLostFocus in ExcelHandle to "formPositionLink"
-        ExcelHandle.strFormThatLostFocus = "formPositionLink"
+        RtdGlobal.ExcelHandle.strFormThatLostFocus = "formPositionLink"
     End Sub
 
     Private Sub PositionLink_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load

@@ -37,7 +37,7 @@ Public Class PositionServer
             STIQuote = New STIQuoteClass
             bRTDEnabled = True
             STIApp.SetModeXML(True)
-            ExcelHandle.OnAutoEnable()
+            RtdGlobal.ExcelHandle.OnAutoEnable()
         End If
         strTemp = strSym + "_" + strInst
         If Lookup(cPositionMap, strTemp, objAcct) Then

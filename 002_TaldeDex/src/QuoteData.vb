@@ -307,7 +307,7 @@ Public Class QuoteData
 			' The flag is set on every change; the server is notified directly only when
 			' bThrottleOnIdle is set.
 			If bThrottleOnIdle Then
-				QuoteServer.QuoteUpdateNotify()
+				RtdGlobal.QuoteServer.QuoteUpdateNotify()
 			End If
 		End If
 

@@ -11,7 +11,7 @@ Partial Class QuoteLink
 
         MyBase.Dispose(disposing)
 
-        If bCallExcelOnConnect Then ExcelHandle.OnQuoteLinkConnect()
+        If bCallExcelOnConnect Then RtdGlobal.ExcelHandle.OnQuoteLinkConnect()
 
     End Sub
 

@@ -46,12 +46,12 @@ Public Class QuoteLink
 
         'Set the  specified range
         Dim formulaCell As Excel.Range
-        formulaCell = ExcelHandle.ExcelApp.Selection
+        formulaCell = RtdGlobal.ExcelHandle.ExcelApp.Selection
         ' Shows an absolute A1 address of the current selection, e.g. "$A$2:$A$10".
         textboxQuoteLinkCellRange.Text = formulaCell.Address(ReferenceStyle:=Excel.XlReferenceStyle.xlA1)
 
         'Set the paste in cell
-        textboxQuoteLinkPasteCell.Text = ExcelHandle.ExcelApp.ActiveCell.Address(ReferenceStyle:=Excel.XlReferenceStyle.xlA1)
+        textboxQuoteLinkPasteCell.Text = RtdGlobal.ExcelHandle.ExcelApp.ActiveCell.Address(ReferenceStyle:=Excel.XlReferenceStyle.xlA1)
 
     End Sub
 
@@ -90,7 +90,7 @@ Public Class QuoteLink
         ' Range throws on an address it cannot parse. Both checks run before any saved setting is
         ' touched, so bad input leaves the previous choices intact.
         Try
-            r = ExcelHandle.Worksheet.Range(textboxQuoteLinkCellRange.Text)
+            r = RtdGlobal.ExcelHandle.Worksheet.Range(textboxQuoteLinkCellRange.Text)
         Catch
             MsgBox("The cell range you have entered for the location" & vbCrLf & _
                 "of the symbol information is invalid.", _
@@ -101,7 +101,7 @@ Public Class QuoteLink
         'Test if the paste cell is valid
         Dim p As Excel.Range
         Try
-            p = ExcelHandle.Worksheet.Range(textboxQuoteLinkPasteCell.Text)
+            p = RtdGlobal.ExcelHandle.Worksheet.Range(textboxQuoteLinkPasteCell.Text)
         Catch
             MsgBox("The cell you have entered for the insertion point" & vbCrLf & _
                 "of the quote data is invalid.", _
@@ -138,34 +138,34 @@ Public Class QuoteLink
     End Sub
 
     Private Sub textboxQuoteLinkCellRange_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles textboxQuoteLinkCellRange.GotFocus
-        ExcelHandle.bQuoteLinkCellRangeFocus = True
+        RtdGlobal.ExcelHandle.bQuoteLinkCellRangeFocus = True
     End Sub
 
     Private Sub textboxQuoteLinkCellRange_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles textboxQuoteLinkCellRange.LostFocus
         ' The flag is kept while this form is marked as deactivated. It is cleared only when focus
         ' leaves the box with the form still active.
-        If ExcelHandle.strFormThatLostFocus <> "formQuoteLink" Then
-            ExcelHandle.bQuoteLinkCellRangeFocus = False
+        If RtdGlobal.ExcelHandle.strFormThatLostFocus <> "formQuoteLink" Then
+            RtdGlobal.ExcelHandle.bQuoteLinkCellRangeFocus = False
         End If
     End Sub
 
     Private Sub textboxQuoteLinkPasteCell_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles textboxQuoteLinkPasteCell.GotFocus
-        ExcelHandle.bQuoteLinkPasteCellFocus = True
+        RtdGlobal.ExcelHandle.bQuoteLinkPasteCellFocus = True
     End Sub
 
     Private Sub textboxQuoteLinkPasteCell_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles textboxQuoteLinkPasteCell.LostFocus
-        If ExcelHandle.strFormThatLostFocus <> "formQuoteLink" Then
-            ExcelHandle.bQuoteLinkPasteCellFocus = False
+        If RtdGlobal.ExcelHandle.strFormThatLostFocus <> "formQuoteLink" Then
+            RtdGlobal.ExcelHandle.bQuoteLinkPasteCellFocus = False
         End If
     End Sub
 
     Private Sub QuoteLink_Deactivate(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Deactivate
-        ExcelHandle.strFormThatLostFocus = "formQuoteLink"
+        RtdGlobal.ExcelHandle.strFormThatLostFocus = "formQuoteLink"
     End Sub
 
     Private Sub QuoteLink_Activated(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Activated
         ' Clearing the marker lets the LostFocus handlers reset their flags again.
-        ExcelHandle.strFormThatLostFocus = ""
+        RtdGlobal.ExcelHandle.strFormThatLostFocus = ""
     End Sub
 
     Private Sub QuoteLink_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load

@@ -10,7 +10,7 @@ Public Class QuoteServer
         RtdGlobal.QuoteServer = Me 'creating new QuoteServer in RtdGlobal module
         ' The timer period follows Excel's throttle interval. A value of 0 switches to
         ' throttle-on-idle with no timer.
-        SetTimer(ExcelHandle.ExcelApp.RTD.ThrottleInterval) 'Setting the timer
+        SetTimer(RtdGlobal.ExcelHandle.ExcelApp.RTD.ThrottleInterval) 'Setting the timer
     End Sub
     Private m_ExcelRTDUpdate As Excel.IRTDUpdateEvent 'Create a new IRTD Update Event object variable
     ''' <summary>
@@ -39,7 +39,7 @@ Public Class QuoteServer
             STIQuote = New STIQuoteClass 'sets STIQuote
             bRTDEnabled = True
             STIApp.SetModeXML(True)
-            ExcelHandle.OnAutoEnable() 'Load,Unload,otherwise
+            RtdGlobal.ExcelHandle.OnAutoEnable() 'Load,Unload,otherwise
         End If
         Dim rtdquote As QuoteData
         'Check to see if quote has been received for symbols

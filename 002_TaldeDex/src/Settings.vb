@@ -15,7 +15,7 @@ Public Class Settings
     Sub InitFormComponents()
         ' read and display current setting
         Dim iThrottle As Integer
-        iThrottle = ExcelHandle.ExcelApp.RTD.ThrottleInterval
+        iThrottle = RtdGlobal.ExcelHandle.ExcelApp.RTD.ThrottleInterval
         textboxThrottle.Text = CStr(iThrottle)
     End Sub
 
@@ -36,7 +36,7 @@ Public Class Settings
             Return
         End If
 
-        ExcelHandle.SetRTDThrottleInterval(iThrottle)
+        RtdGlobal.ExcelHandle.SetRTDThrottleInterval(iThrottle)
         ' The dialog closes only after a valid value is applied. Invalid input returns early and
         ' leaves it open for correction.
         Me.Close()
@@ -58,7 +58,7 @@ Public Class Settings
             Return
         End If
 
-        ExcelHandle.SetRTDThrottleInterval(iThrottle)
+        RtdGlobal.ExcelHandle.SetRTDThrottleInterval(iThrottle)
 
     End Sub
 
@@ -70,6 +70,6 @@ Public Class Settings
         ' Restoring the default applies 200 ms at once, without waiting for Apply or OK. Cancel
         ' afterwards does not undo it.
         textboxThrottle.Text = "200"
-        ExcelHandle.SetRTDThrottleInterval(200)
+        RtdGlobal.ExcelHandle.SetRTDThrottleInterval(200)
     End Sub
 End Class
