@@ -15,13 +15,14 @@ static class Host
 {
     static Excel.Application excel;
     static IDTExtensibility2 addIn;
-    static Control ui;
+    static Form ui;
 
     [STAThread]
     static void Main()
     {
-        ui = new Control();
-        ui.CreateControl(); // the UI thread's synchronization context, which the RTD engine posts to
+        // Excel's window: the user's clicks in the sheet take the focus from the add-in's dialogs.
+        ui = new Form { Text = "Excel", Width = 240, Height = 60, StartPosition = FormStartPosition.Manual };
+        ui.Show();
         excel = new Excel.Application();
         System.Reflection.Assembly.Load("TaldeDex");
         addIn = (IDTExtensibility2)Microsoft.VisualBasic.Interaction.CreateObject("TaldeDex.Connect");
@@ -56,6 +57,8 @@ static class Host
                     Console.WriteLine($"typed {text} into {words[1]}");
                     break;
                 case "select":
+                    ui.Activate(); // the click in the sheet: let the dialogs see their deactivation first
+                    for (int i = 0; i < 10; i++) { Application.DoEvents(); Thread.Sleep(20); }
                     excel.ActiveSheet.Range(rest).Select();
                     Console.WriteLine("selected " + excel.Selection.Address());
                     break;
