@@ -9,7 +9,8 @@ if ! dotnet build TaldeDex.slnx -nologo -clp:NoSummary -v:q; then
   echo "0 passed, 1 failed"
   exit 1
 fi
-runner=~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe
+packages=$(dotnet nuget locals global-packages --list | sed 's/^global-packages: //')
+runner=${packages%/}/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe
 if [ -z "${DISPLAY:-}" ]; then
   Xvfb :99 -screen 0 1280x1024x24 >/dev/null 2>&1 &
   xvfb=$!
