@@ -77,12 +77,18 @@ namespace Microsoft.Office.Interop.Excel
         internal static bool Missing(object o) => o == null || o is System.Reflection.Missing;
         // Excel's "bad reference" error (0x800A03EC), also raised for bad indexes here.
         internal static COMException Bad() => new COMException("Exception from HRESULT: 0x800A03EC", unchecked((int)0x800A03EC));
-        internal static T Find<T>(List<T> items, object index, Func<T, string> name)
+        // By name (case ignored) or by 1-based position; notFound is the host's error for a miss.
+        internal static T Find<T>(List<T> items, object index, Func<T, string> name, Func<Exception> notFound) where T : class
         {
             T hit = index is string s ? items.FirstOrDefault(t => string.Equals(name(t), s, StringComparison.OrdinalIgnoreCase))
-                : !Missing(index) && Convert.ToInt32(index) >= 1 && Convert.ToInt32(index) <= items.Count ? items[Convert.ToInt32(index) - 1] : default(T);
-            if (hit == null) throw new COMException("Invalid index.", unchecked((int)0x8002000B));
+                : !Missing(index) && Convert.ToInt32(index) >= 1 && Convert.ToInt32(index) <= items.Count ? items[Convert.ToInt32(index) - 1] : null;
+            if (hit == null) throw notFound();
             return hit;
+        }
+
+        internal static T Find<T>(List<T> items, object index, Func<T, string> name) where T : class
+        {
+            return Find(items, index, name, () => new COMException("Invalid index.", unchecked((int)0x8002000B)));
         }
 
         internal static string ColName(int c)
@@ -430,28 +436,18 @@ namespace Microsoft.Office.Interop.Excel
         }
 
         /// <summary>Absolute A1 text by default: "$A$1", "$A$3:$C$6", whole rows "$3:$3", whole
-        /// columns "$A:$A". External gives "[Book1]Sheet1!$A$1".</summary>
+        /// columns "$A:$A". The add-in asks only for A1 references to this sheet, so ReferenceStyle,
+        /// External and RelativeTo are taken and not used.</summary>
         public string Address(object RowAbsolute = null, object ColumnAbsolute = null,
                               XlReferenceStyle ReferenceStyle = XlReferenceStyle.xlA1,
                               object External = null, object RelativeTo = null)
         {
             bool ra = Util.Missing(RowAbsolute) || Convert.ToBoolean(RowAbsolute);
             bool ca = Util.Missing(ColumnAbsolute) || Convert.ToBoolean(ColumnAbsolute);
-            Func<int, int, string> at;
-            if (ReferenceStyle == XlReferenceStyle.xlR1C1)
-            {
-                var baseCell = RelativeTo as Range;
-                int br = baseCell?.R1 ?? 1, bc = baseCell?.C1 ?? 1;
-                Func<string, int, int, bool, string> rc = (l, v, b, abs) => l + (abs ? v.ToString() : v == b ? "" : "[" + (v - b) + "]");
-                at = (r, c) => (r > 0 ? rc("R", r, br, ra) : "") + (c > 0 ? rc("C", c, bc, ca) : "");
-            }
-            else
-                at = (r, c) => (c > 0 ? (ca ? "$" : "") + Util.ColName(c) : "") + (r > 0 ? (ra ? "$" : "") + r : "");
-            string s = Rows ? at(R1, 0) + ":" + at(R2, 0)
-                     : Cols ? at(0, C1) + ":" + at(0, C2)
-                     : R1 == R2 && C1 == C2 ? at(R1, C1) : at(R1, C1) + ":" + at(R2, C2);
-            if (!Util.Missing(External) && Convert.ToBoolean(External)) s = "[" + Ws.Book.Name + "]" + Ws.Name + "!" + s;
-            return s;
+            Func<int, int, string> at = (r, c) => (c > 0 ? (ca ? "$" : "") + Util.ColName(c) : "") + (r > 0 ? (ra ? "$" : "") + r : "");
+            return Rows ? at(R1, 0) + ":" + at(R2, 0)
+                 : Cols ? at(0, C1) + ":" + at(0, C2)
+                 : R1 == R2 && C1 == C2 ? at(R1, C1) : at(R1, C1) + ":" + at(R2, C2);
         }
 
         /// <summary>Every cell, row by row.</summary>

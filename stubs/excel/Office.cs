@@ -4,6 +4,7 @@
 using System;
 using System.Collections;
 using System.Collections.Generic;
+using Microsoft.Office.Interop.Excel;
 
 namespace Microsoft.Office.Core
 {
@@ -13,23 +14,13 @@ namespace Microsoft.Office.Core
 
     internal static class Lookup
     {
-        internal static bool Missing(object o) => o == null || o is System.Reflection.Missing;
+        internal static bool Missing(object o) => Util.Missing(o);
 
         // By name (case and "&" accelerators ignored) or by 1-based position.
-        internal static T Find<T>(List<T> items, object index, Func<T, string> name)
+        internal static T Find<T>(List<T> items, object index, Func<T, string> name) where T : class
         {
-            if (index is string s)
-            {
-                string want = s.Replace("&", "");
-                foreach (T t in items)
-                    if (string.Equals(name(t).Replace("&", ""), want, StringComparison.OrdinalIgnoreCase)) return t;
-            }
-            else if (!Missing(index))
-            {
-                int i = Convert.ToInt32(index);
-                if (i >= 1 && i <= items.Count) return items[i - 1];
-            }
-            throw new ArgumentException("Value does not fall within the expected range.");
+            return Util.Find(items, index is string s ? s.Replace("&", "") : index, t => name(t).Replace("&", ""),
+                () => new ArgumentException("Value does not fall within the expected range."));
         }
     }
 
