@@ -63,12 +63,15 @@ static class Host
                     Console.WriteLine("selected " + excel.Selection.Address());
                     break;
                 case "sheet":
-                    var sheets = excel.ActiveWorkbook.Worksheets;
-                    (sheets.Cast<Excel.Worksheet>().FirstOrDefault(s => s.Name == rest) ?? Named(sheets.Add(), rest)).Activate();
+                    var sheet = excel.ActiveWorkbook.Worksheets.Cast<Excel.Worksheet>().FirstOrDefault(s => s.Name == rest);
+                    if (sheet == null) (sheet = excel.ActiveWorkbook.Worksheets.Add()).Name = rest;
+                    sheet.Activate();
                     Console.WriteLine("sheet " + excel.ActiveSheet.Name);
                     break;
                 case "book":
-                    (excel.Workbooks.Cast<Excel.Workbook>().FirstOrDefault(b => b.Name == rest) ?? Named(excel.Workbooks.Add(), rest)).Activate();
+                    var book = excel.Workbooks.Cast<Excel.Workbook>().FirstOrDefault(b => b.Name == rest);
+                    if (book == null) (book = excel.Workbooks.Add()).Name = rest;
+                    book.Activate();
                     Console.WriteLine("book " + excel.ActiveWorkbook.Name);
                     break;
                 case "show":
@@ -111,12 +114,5 @@ static class Host
         if (button == null) Console.WriteLine("no button " + caption);
         else if (!button.Enabled) Console.WriteLine(caption + " is disabled");
         else { button.Execute(); Console.WriteLine("clicked " + caption); }
-    }
-
-    static T Named<T>(T item, string name)
-    {
-        if (item is Excel.Worksheet sheet) sheet.Name = name;
-        if (item is Excel.Workbook book) book.Name = name;
-        return item;
     }
 }
