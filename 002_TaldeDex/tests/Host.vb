@@ -398,10 +398,34 @@ Public Class Host
     End Property
 
     Public Shared Function QuoteRtd(symbol As String, exch As String, field As String) As String
-        Return "=RTD(""Quote.Server""" & Sep & Sep & """" & String.Join("""" & Sep & """", {symbol, exch, field}) & """)"
+        Return Rtd("Quote.Server", symbol, exch, field)
     End Function
 
     Public Shared Function PositionRtd(symbol As String, inst As String, account As String, field As String) As String
-        Return "=RTD(""Position.Server""" & Sep & Sep & """" & String.Join("""" & Sep & """", {symbol, inst, account, field}) & """)"
+        Return Rtd("Position.Server", symbol, inst, account, field)
     End Function
+
+    ''' <summary>=RTD("server", , "topic", ...), the server argument left empty.</summary>
+    Shared Function Rtd(server As String, ParamArray topics As String()) As String
+        Return "=RTD(""" & server & """" & Sep & Sep & """" & String.Join("""" & Sep & """", topics) & """)"
+    End Function
+End Class
+
+''' <summary>
+''' What every test class shares: the one loaded add-in, and after each test the dialogs it left
+''' open cancelled and the message loop checked for exceptions and unexpected message boxes.
+''' </summary>
+Public MustInherit Class ExcelTests
+    Implements IDisposable
+
+    Protected ReadOnly h As Host
+
+    Protected Sub New(host As Host)
+        h = host
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        h.CloseDialogs()
+        h.CheckMessageLoop()
+    End Sub
 End Class

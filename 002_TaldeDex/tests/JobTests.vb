@@ -5,17 +5,10 @@
 ''' </summary>
 <Collection("Excel")>
 Public Class JobTests
-    Implements IDisposable
-
-    ReadOnly h As Host
+    Inherits ExcelTests
 
     Public Sub New(host As Host)
-        h = host
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        h.CloseDialogs()
-        h.CheckMessageLoop()
+        MyBase.New(host)
     End Sub
 
     <Fact>

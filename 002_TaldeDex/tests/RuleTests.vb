@@ -1,17 +1,10 @@
 ''' <summary>The rules and branches the jobs rest on, related cases together.</summary>
 <Collection("Excel")>
 Public Class RuleTests
-    Implements IDisposable
-
-    ReadOnly h As Host
+    Inherits ExcelTests
 
     Public Sub New(host As Host)
-        h = host
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        h.CloseDialogs()
-        h.CheckMessageLoop()
+        MyBase.New(host)
     End Sub
 
     <Theory>
