@@ -607,11 +607,11 @@ Public Class ExcelHandle
     End Sub
 
     Public Function QuoteFormula(ByVal strFormattedSym As String, ByVal strFormattedExch As String, ByVal strType As String) As String
-        ' The list separator comes from the thread culture, with a space after it. The empty
-        ' argument between the first two separators is RTD's server argument. With "," as the
-        ' separator, ("ABC", "*", "Last Price") gives =RTD("Quote.Server", , "ABC", "*",
-        ' "fLastPrice").
-        Dim strListSep As String = System.Threading.Thread.CurrentThread.CurrentCulture.TextInfo.ListSeparator + " "
+        ' Range.Formula takes English syntax whatever the user's regional settings, so the list
+        ' separator is always "," with a space after it. The empty argument between the first two
+        ' separators is RTD's server argument. ("ABC", "*", "Last Price") gives
+        ' =RTD("Quote.Server", , "ABC", "*", "fLastPrice").
+        Dim strListSep As String = ", "
 
         Return "=RTD(" & _
                 """Quote.Server""" & strListSep & strListSep & _
@@ -623,9 +623,9 @@ Public Class ExcelHandle
     End Function
 
     Public Function PositionFormula(ByVal strSymbol As String, ByVal strInst As String, ByVal strAccount As String, ByVal strType As String) As String
-        Dim strListSep As String = System.Threading.Thread.CurrentThread.CurrentCulture.TextInfo.ListSeparator + " "
+        Dim strListSep As String = ", "
 
-        ' A "*" instrument is sent as "E". With a "," separator, ("ABC", "*", "ACCT1", "Pos")
+        ' A "*" instrument is sent as "E". ("ABC", "*", "ACCT1", "Pos")
         ' gives =RTD("Position.Server", , "ABC", "E", "ACCT1", "nPos").
         If strInst = "*" Then  'change * to E
             strInst = "E"

@@ -391,11 +391,7 @@ Public Class Host
 
     ' ---- the formulas the add-in writes ----
 
-    Shared ReadOnly Property Sep As String
-        Get
-            Return Globalization.CultureInfo.CurrentCulture.TextInfo.ListSeparator & " "
-        End Get
-    End Property
+    Const Sep As String = ", "   ' Range.Formula is English syntax, whatever the regional settings
 
     Public Shared Function QuoteRtd(symbol As String, exch As String, field As String) As String
         Return Rtd("Quote.Server", symbol, exch, field)

@@ -135,7 +135,13 @@ Public Class JobTests
                   headers.Checked = True
                   Host.Ctl(Of TextBox)(f, "textboxQuoteLinkPasteCell").Text = "C2"
               End Sub)
-        h.Press(f, "buttonConnect")
+        Dim culture = Thread.CurrentThread.CurrentCulture   ' flows into the UI thread's work, as regional settings would apply
+        Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")   ' lists take ";" here
+        Try
+            h.Press(f, "buttonConnect")
+        Finally
+            Thread.CurrentThread.CurrentCulture = culture
+        End Try
         Assert.False(h.IsOpen(f))
         Assert.Equal({"Symbol", "Last Price", "Last Time",
                       "QLA", Host.QuoteRtd("QLA", "*", "fLastPrice"), Host.QuoteRtd("QLA", "*", "strUpdateTime"),

@@ -75,14 +75,13 @@ namespace Microsoft.Office.Interop.Excel
 
         internal static string Text(object v) => v == null || v is DBNull ? "" : Convert.ToString(v, CultureInfo.CurrentCulture);
 
-        /// <summary>The arguments of "=RTD(...)", split at the culture's list separator, spaces and
-        /// quotes stripped; null for any other formula.</summary>
+        /// <summary>The arguments of "=RTD(...)", split at ",", spaces and quotes stripped; null for
+        /// any other formula. Range.Formula is English syntax whatever the regional settings.</summary>
         static string[] Parse(string f)
         {
             f = f.Trim();
             if (!f.StartsWith("=RTD(", StringComparison.OrdinalIgnoreCase) || !f.EndsWith(")")) return null;
-            string sep = CultureInfo.CurrentCulture.TextInfo.ListSeparator;
-            return f.Substring(5, f.Length - 6).Split(new[] { sep }, StringSplitOptions.None)
+            return f.Substring(5, f.Length - 6).Split(',')
                     .Select(a => a.Trim().Trim('"')).ToArray();
         }
 
