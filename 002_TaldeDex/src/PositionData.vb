@@ -276,25 +276,27 @@ Public Class PositionData
     End Function
 
     ''' <summary>
-    ''' Does nothing for a field that no cell has subscribed to. Otherwise it stores the new
-    ''' value on the item, queues its topic once per topic ID, then notifies the server.
+    ''' Does nothing for a field that no cell has subscribed to. Otherwise, for each topic of the
+    ''' field, it stores the new value on the item, queues its topic once per topic ID, then
+    ''' notifies the server.
     ''' </summary>
     Public Sub HandleUpdate(ByVal strType As String, ByRef objData As Object)
         Dim positionItem As PositionItem
         Dim existingItem As PositionItem
-        If RtdGlobal.Lookup(cPositionItems, strType, positionItem) Then
+        For Each positionItem In cPositionItems
+            If StrComp(positionItem.strType, strType, CompareMethod.Text) <> 0 Then Continue For
             positionItem.objData = objData
             ' existingItem only serves to test whether the topic is already queued, so a topic
             ' changed several times is sent once with its latest value.
+            ' Holds mutex2 while the shared update queue is looked up and written; the same lock
+            ' is used in RefreshAllData and RefreshData.
+            RtdGlobal.mutex2.WaitOne()
             If RtdGlobal.Lookup(RtdGlobal.cPositionTopicsForUpdate, CStr(positionItem.nTopicID), existingItem) = False Then
-                ' Holds mutex2 while the shared update queue is written; the same lock is used
-                ' in RefreshAllData.
-                RtdGlobal.mutex2.WaitOne()
                 RtdGlobal.cPositionTopicsForUpdate.Add(positionItem, CStr(positionItem.nTopicID))
-                RtdGlobal.mutex2.ReleaseMutex()
             End If
+            RtdGlobal.mutex2.ReleaseMutex()
             RtdGlobal.PositionServer.OnSTIPositionUpdate()
-        End If
+        Next
     End Sub
 
     Public Sub RefreshAllData()

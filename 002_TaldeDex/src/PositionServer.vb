@@ -43,11 +43,13 @@ Public Class PositionServer
         If Lookup(cPositionMap, strTemp, objAcct) Then
             If Lookup(objAcct, strAcct, d) Then
                 'Need to check to see that the requesting metric is there
-                If Not Lookup(d.cPositionItems, strMetric, tempItem) Then
+                ' Items are kept per topic, so a second topic for the same metric (the account
+                ' written in another case, say) gets its own item and is refreshed too.
+                If Not Lookup(d.cPositionItems, CStr(TopicID), tempItem) Then
                     'New TopicID
                     Dim strQuoteKey As String
                     tempItem = New PositionItem(strSym, strInst, strAcct, strMetric, TopicID)
-                    d.cPositionItems.Add(tempItem, strMetric)
+                    d.cPositionItems.Add(tempItem, CStr(TopicID))
                     ' Keyed by TopicID converted to text. DisconnectData looks up by
                     ' CStr(TopicID), so both forms must match.
                     cPositionItems.Add(tempItem, TopicID)
@@ -82,7 +84,7 @@ Public Class PositionServer
                 d.OnPositionUpdate(p)
                 'create new tempItem
                 tempItem = New PositionItem(strSym, strInst, strAcct, strMetric, TopicID)
-                d.cPositionItems.Add(tempItem, strMetric)
+                d.cPositionItems.Add(tempItem, CStr(TopicID))
                 cPositionItems.Add(tempItem, TopicID)
                 'New TopicID
                 If IsQuoteRequired(strMetric, strSym, strInst) Then
@@ -111,7 +113,7 @@ Public Class PositionServer
             cPositionMap.Add(objAcct, strTemp)
             'create new tempItem
             tempItem = New PositionItem(strSym, strInst, strAcct, strMetric, TopicID)
-            d.cPositionItems.Add(tempItem, strMetric)
+            d.cPositionItems.Add(tempItem, CStr(TopicID))
             cPositionItems.Add(tempItem, TopicID)
             'New TopicID
             If IsQuoteRequired(strMetric, strSym, strInst) Then
@@ -120,12 +122,14 @@ Public Class PositionServer
                 SetAt(cRequestedSnap, strSym + "." + strQuoteKey, True)
                 STIQuote.RegisterQuote(strSym, strQuoteKey)
             End If
-            ' The flag keeps RegisterForPositions from being called more than once.
-            If Not bRegisteredForPositions Then
-                STIPosition.RegisterForPositions()
-                bRegisteredForPositions = True
-            End If
 
+        End If
+        ' The flag keeps RegisterForPositions from being called more than once. It is checked
+        ' for every topic, so a server started after ServerTerminate registers again even for
+        ' positions already in the map.
+        If Not bRegisteredForPositions Then
+            STIPosition.RegisterForPositions()
+            bRegisteredForPositions = True
         End If
         ' Here we actually give the topic id its data to display.
         Return tempItem.objData
@@ -144,7 +148,7 @@ Public Class PositionServer
 
         ' Only the item is removed. The PositionData, its account entry and any quote registration
         ' stay in place.
-        objPosCost.cPositionItems.Remove(strMetric)
+        objPosCost.cPositionItems.Remove(CStr(TopicID))
         cPositionItems.Remove(CStr(TopicID))
     End Sub
     ' If heartbeat returns -1, then the sever is terminated
@@ -179,6 +183,7 @@ Public Class PositionServer
     End Function
     Public Sub ServerTerminate() Implements Microsoft.Office.Interop.Excel.IRtdServer.ServerTerminate
         m_ExcelRTDUpdate = Nothing
+        bRegisteredForPositions = False
         STIPosition.DeRegisterPositions()
     End Sub
     Public Sub OnSTIPositionUpdate()

@@ -7,8 +7,8 @@ Imports System.Runtime.InteropServices
 Public Class QuoteData
 
 	''' <summary>
-	''' Maps a field name such as "fLastPrice" to the QuoteItem that carries its topic ID; a field
-	''' with no entry here is never queued.
+	''' Maps each topic ID to its QuoteItem, which names the field, such as "fLastPrice"; a field
+	''' with no item here is never queued.
 	''' </summary>
 	Dim m_cQuoteItems As New Collection
 	''' <summary>
@@ -290,26 +290,27 @@ Public Class QuoteData
 		Dim quoteItemForUpdateList As QuoteItem
 
 		' Only fields with a registered QuoteItem are queued; changes to other fields are stored
-		' but not sent.
-		If Lookup(cQuoteItems, strType, oQuoteItem) Then
+		' but not sent. Every topic that asks for the field has its own item.
+		For Each oQuoteItem In cQuoteItems
+			If StrComp(oQuoteItem.strType, strType, CompareMethod.Text) <> 0 Then Continue For
 			' The item is overwritten in place, so a queued topic always carries the latest value
 			' when the queue is read.
 			oQuoteItem.objData = objData
 			' Add this quote update to the list of quotes to be updated on the TWS if it is not already there
+			' The lookup and the Add are made while holding mutex1, so RefreshData cannot
+			' replace or read the list between them.
+			mutex1.WaitOne()
 			If Not Lookup(cQuoteTopicsForUpdate, CStr(oQuoteItem.nTopicID), quoteItemForUpdateList) Then
-				' The Add is made while holding mutex1, so it does not interleave with other
-				' holders of that mutex.
-				mutex1.WaitOne()
 				cQuoteTopicsForUpdate.Add(oQuoteItem, oQuoteItem.nTopicID)
-				mutex1.ReleaseMutex()
 			End If
+			mutex1.ReleaseMutex()
 			bUpdateQuotes = True
 			' The flag is set on every change; the server is notified directly only when
 			' bThrottleOnIdle is set.
 			If bThrottleOnIdle Then
 				RtdGlobal.QuoteServer.QuoteUpdateNotify()
 			End If
-		End If
+		Next
 
 	End Sub
 

@@ -51,7 +51,7 @@ Public Class QuoteServer
             ' registers the symbol. The cell shows "Waiting..." until a refresh delivers a value.
             cQuotes.Add(rtdquote, strSymAndExch)
             rtdFirstItem = New QuoteItem(strSymAndExch, strDataType, TopicID)
-            rtdquote.cQuoteItems.Add(rtdFirstItem, strDataType)
+            rtdquote.cQuoteItems.Add(rtdFirstItem, CStr(TopicID))
             cQuoteItems.Add(rtdFirstItem, CStr(TopicID))
             SetAt(cRequestedSnap, strSymAndExch, True)
             STIQuote.RegisterQuote(strSymbol, strExchange)
@@ -63,19 +63,19 @@ Public Class QuoteServer
             ' again and answered with "Waiting...".
             If Lookup(cMDXSymbols, strSymbol, strSymbolandExchange) And Not Lookup(cRequestedSnap, strSymAndExch, bTest) Then
                 rtdFirstItem = New QuoteItem(strSymAndExch, strDataType, TopicID)
-                rtdquote.cQuoteItems.Add(rtdFirstItem, strDataType)
+                rtdquote.cQuoteItems.Add(rtdFirstItem, CStr(TopicID))
                 cQuoteItems.Add(rtdFirstItem, CStr(TopicID))
                 SetAt(cRequestedSnap, strSymAndExch, True)
                 STIQuote.RegisterQuote(strSymbol, strExchange)
                 Return "Waiting..."
             End If
             Dim rtdSecondItem As QuoteItem
-            ' Only one item is kept per field of a quote. A later topic for the same field is
-            ' answered from the existing item and gets no entry in cQuoteItems.
-            If Not Lookup(rtdquote.cQuoteItems, strDataType, rtdSecondItem) Then
+            ' Items are kept per topic, so two topics for the same field of a quote (the symbol
+            ' written in another case, say) each get their own item and are both refreshed.
+            If Not Lookup(rtdquote.cQuoteItems, CStr(TopicID), rtdSecondItem) Then
                 'If the item isn't in our collection then add it
                 rtdSecondItem = New QuoteItem(strSymAndExch, strDataType, TopicID)
-                rtdquote.cQuoteItems.Add(rtdSecondItem, strDataType)
+                rtdquote.cQuoteItems.Add(rtdSecondItem, CStr(TopicID))
                 cQuoteItems.Add(rtdSecondItem, CStr(TopicID))
             End If
             'Tell them the data element they asked for
@@ -97,7 +97,7 @@ Public Class QuoteServer
         strDataType = rtdquoteItem.strType
         Dim rtdquote As QuoteData
         rtdquote = cQuotes(strSymAndExch)
-        rtdquote.cQuoteItems.Remove(strDataType)
+        rtdquote.cQuoteItems.Remove(CStr(TopicID))
         cQuoteItems.Remove(CStr(TopicID))
 
     End Sub
@@ -149,6 +149,10 @@ Public Class QuoteServer
             m_Timer.Stop()
         End If
         m_Timer = Nothing
+        ' Nothing stays registered, so a server started later registers its quotes anew.
+        cQuotes = New Collection
+        cRequestedSnap = New Collection
+        bRegisteredForMDX = False
         STIQuote.DeRegisterAllQuotes()
     End Sub
     Public Sub SetTimer(ByVal nMillisecs As Integer)

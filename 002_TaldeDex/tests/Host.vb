@@ -383,6 +383,19 @@ Public Class Host
         Return Run(Function() ws.UsedRange.Cast(Of Excel.Range)().Where(Function(c) c.Formula = content).Select(Function(c) c.Address()).ToArray())
     End Function
 
+    ''' <summary>Deletes every formula of the RTD server in every workbook: Excel has no topic left for it.</summary>
+    Public Sub ClearRtd(server As String)
+        Run(Sub()
+                For Each book As Excel.Workbook In App.Workbooks
+                    For Each sheet As Excel.Worksheet In book.Worksheets
+                        For Each cell As Excel.Range In sheet.UsedRange
+                            If cell.Formula.Contains(server) Then cell.Formula = ""
+                        Next
+                    Next
+                Next
+            End Sub)
+    End Sub
+
     ''' <summary>Waits until the cell shows the text; returns what it shows.</summary>
     Public Function Shows(ws As Excel.Worksheet, address As String, expected As String) As String
         WaitFor(Function() ws.Range(address).Text = expected)

@@ -85,9 +85,24 @@ Public Class JobTests
         h.Run(Sub() STIPlatform.SetQuote("Q3A", "nImbalance=-4000"))
         Assert.Equal("-4000", h.Shows(ws, "B3", "-4000"))
 
-        Assert.True(Host.Quote("Q3A.*").cQuoteItems.Contains("nBidSize"))
+        Dim fields = Function() Host.Quote("Q3A.*").cQuoteItems.Cast(Of QuoteItem)().Select(Function(i) i.strType).ToArray()
+        Assert.Contains("nBidSize", fields())
         h.Put(ws, "A3", "replaced")   ' the last cell of the topic: DisconnectData
-        Assert.False(Host.Quote("Q3A.*").cQuoteItems.Contains("nBidSize"))
+        Assert.DoesNotContain("nBidSize", fields())
+
+        h.Put(ws, "C1", Host.QuoteRtd("q3a", "*", "fLastPrice"))   ' another topic for the same field
+        h.Run(Sub() STIPlatform.SetQuote("Q3A", "fLastPrice=13"))
+        Assert.Equal({"13", "13"}, {h.Shows(ws, "A1", "13"), h.Shows(ws, "C1", "13")})
+        h.Put(ws, "A1", "")
+        h.Run(Sub() STIPlatform.SetQuote("Q3A", "fLastPrice=14"))
+        Assert.Equal("14", h.Shows(ws, "C1", "14"))
+        h.Put(ws, "C1", "")
+        Assert.DoesNotContain("fLastPrice", fields())
+
+        h.ClearRtd("Quote.Server")   ' Excel terminates the server; the next formula starts another
+        h.Put(ws, "A1", Host.QuoteRtd("Q3A", "*", "fLastPrice"))
+        h.Run(Sub() STIPlatform.SetQuote("Q3A", "fLastPrice=15"))
+        Assert.Equal("15", h.Shows(ws, "A1", "15"))
     End Sub
 
     <Fact>
@@ -106,14 +121,22 @@ Public Class JobTests
         h.Shows(ws, "A3", "200")
         Assert.Equal({"100", "4", "200", "225", "50"}, shown())   ' 100 * 52 - 5000
 
+        h.Put(ws, "A6", Host.PositionRtd("P4A", "E", "ACC4", "nPos"))   ' another topic for the same metric
         h.Run(Sub() STIPlatform.SetPosition("ACC4", "P4A", "E", "nSharesSld=100", "nTicketsSld=2"))
         h.Shows(ws, "A1", "50")
         Assert.Equal({"50", "5", "-2400", "-2375", "100"}, shown())
+        Assert.Equal("50", h.Shows(ws, "A6", "50"))
 
         Dim position = CType(CType(CType(Host.Global("cPositionMap"), Collection)("P4A_E"), Collection)("ACC4"), PositionData)
-        Assert.True(position.cPositionItems.Contains("fPosAvgPrc"))
+        Dim metrics = Function() position.cPositionItems.Cast(Of PositionItem)().Select(Function(i) i.strType).ToArray()
+        Assert.Contains("fPosAvgPrc", metrics())
         h.Put(ws, "A5", "replaced")
-        Assert.False(position.cPositionItems.Contains("fPosAvgPrc"))
+        Assert.DoesNotContain("fPosAvgPrc", metrics())
+
+        h.ClearRtd("Position.Server")   ' Excel terminates the server; the next formula starts another
+        h.Put(ws, "B1", Host.PositionRtd("P4A", "E", "ACC4", "nPos"))
+        h.Run(Sub() STIPlatform.SetPosition("ACC4", "P4A", "E", "nSharesBot=200"))
+        Assert.Equal("100", h.Shows(ws, "B1", "100"))
     End Sub
 
     <Fact>

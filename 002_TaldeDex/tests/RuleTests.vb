@@ -187,8 +187,8 @@ Public Class RuleTests
         h.Put(ws, "A2", Host.QuoteRtd("RD1", "*", "fBidPrice"))
         h.Run(Sub() STIPlatform.SetQuote("RD1", "fLastPrice=1", "fBidPrice=2"))
         Assert.Equal({"1", "2"}, {h.Shows(ws, "A1", "1"), h.Shows(ws, "A2", "2")})
-        Dim items = Host.Quote("RD1.*").cQuoteItems
-        Dim last = CType(items("fLastPrice"), QuoteItem).nTopicID, bid = CType(items("fBidPrice"), QuoteItem).nTopicID
+        Dim topic = Function(field As String) Host.Quote("RD1.*").cQuoteItems.Cast(Of QuoteItem)().Single(Function(i) i.strType = field).nTopicID
+        Dim last = topic("fLastPrice"), bid = topic("fBidPrice")
         Dim refreshed = h.Run(Function()   ' in one go, before Excel's own refresh
                                   STIPlatform.SetQuote("RD1", "fLastPrice=3")
                                   STIPlatform.SetQuote("RD1", "fLastPrice=4", "fBidPrice=5")

@@ -134,18 +134,25 @@ namespace Microsoft.Office.Interop.Excel
             }
         }
 
-        /// <summary>DisconnectData when the last cell leaves a topic.</summary>
+        /// <summary>DisconnectData when the last cell leaves a topic, then ServerTerminate when that
+        /// was the server's last topic, as Excel no longer needs it; a later topic starts a new one.</summary>
         void Unbind(Cell cell, Topic t)
         {
+            bool last;
             lock (Sync)
             {
                 t.Cells.Remove(cell);
                 cell.Topic = null;
                 if (t.Cells.Count > 0 || !byId.Remove(t.Id)) return;
                 byKey.Remove(t.Key);
+                last = !byId.Values.Any(o => o.Slot == t.Slot);
+                if (last) foreach (var p in servers.Where(p => p.Value == t.Slot).ToList()) servers.Remove(p.Key);
             }
-            if (t.Slot != null && !t.Slot.Dead)
-                try { t.Slot.Server.DisconnectData(t.Id); } catch (Exception) { }
+            if (t.Slot == null || t.Slot.Dead) return;
+            try { t.Slot.Server.DisconnectData(t.Id); } catch (Exception) { }
+            if (!last) return;
+            t.Slot.Dead = true;
+            try { t.Slot.Server.ServerTerminate(); } catch (Exception) { }
         }
 
         /// <summary>One server per ProgId: made with CreateObject, as Excel does through COM, then
