@@ -159,13 +159,14 @@ Public Class QuoteData
 		' stored one.
 		nQuoteCondition = structQuoteUpdate.nQuoteCondition
 
-		If Not Lookup(cImbalanceMap, structQuoteUpdate.bstrSymbol, nMktImbalance) Then
+		' strSymbol, merged above, still holds the symbol when the update leaves it empty.
+		If Not Lookup(cImbalanceMap, strSymbol, nMktImbalance) Then
 			nMktImbalance = 0
 		End If
-		If Not Lookup(cIndHighMap, structQuoteUpdate.bstrSymbol, fIndicatorHigh) Then
+		If Not Lookup(cIndHighMap, strSymbol, fIndicatorHigh) Then
 			fIndicatorHigh = 0
 		End If
-		If Not Lookup(cIndLowMap, structQuoteUpdate.bstrSymbol, fIndicatorLow) Then
+		If Not Lookup(cIndLowMap, strSymbol, fIndicatorLow) Then
 			fIndicatorLow = 0
 		End If
 

@@ -52,6 +52,23 @@ Public Class RuleTests
         Assert.Equal({shownLast, change, percent, pe, cap}, {q.fLastPrice, q.fNetChange, q.fPercentChange, q.fPE, q.fMarketCap})
     End Sub
 
+    <Fact>
+    Public Sub QuoteUpdateWithAnEmptySymbolKeepsTheIndicatorsAndImbalanceOfTheQuotesSymbol()
+        Dim maps = {"cIndHighMap", "cIndLowMap", "cImbalanceMap"}.Select(Function(n) CType(Host.Global(n), Collection)).ToArray()
+        Dim q As New QuoteData()
+        h.Run(Sub()
+                  maps(0).Add(12.5, "QUPD")
+                  maps(1).Add(9.25, "QUPD")
+                  maps(2).Add(3000.0, "QUPD")
+                  q.OnQuoteSnap(New structSTIQuoteSnap With {.bstrSymbol = "QUPD", .bstrExch = "*", .fLastPrice = 10})
+                  q.OnQuoteUpdate(New structSTIQuoteUpdate With {.bstrSymbol = "", .fLastPrice = 11})   ' "" is no change
+                  For Each map In maps
+                      map.Remove("QUPD")
+                  Next
+              End Sub)
+        Assert.Equal({11.0, 12.5, 9.25, 3000.0}, {q.fLastPrice, q.fIndicatorHigh, q.fIndicatorLow, CDbl(q.nMktImbalance)})
+    End Sub
+
     ''' <summary>The quote of the position's symbol: close 50 and the case's bid, ask and last.</summary>
     <Theory>
     <InlineData("E", 9.0, 11.0, 52.0, 100, 0, -5000.0, 10.0, 200.0, 210.0, 50.0)>    ' 100 * 52 - 5000
