@@ -21,14 +21,15 @@ Public Class Settings
 
     Private Sub buttonOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles buttonOK.Click
 
-        If IsNumeric(textboxThrottle.Text) = False Then
+        If IsNumeric(textboxThrottle.Text) = False OrElse Math.Abs(CDbl(textboxThrottle.Text)) > Integer.MaxValue Then
             MsgBox("You must enter a valid number for the RTD Throttle Interval.", MsgBoxStyle.Exclamation)
             Return
         End If
 
         Dim iThrottle As Integer
         ' CInt rounds to even, so "2.5" becomes 2 and "-0.4" becomes 0 and passes the check below.
-        ' The five-character limit on the box keeps typed values within Integer range.
+        ' The five-character box still takes exponents such as "9e99", beyond Integer range, so
+        ' the check above refuses those as not valid.
         iThrottle = CInt(textboxThrottle.Text)
 
         If iThrottle < 0 Then
@@ -45,7 +46,7 @@ Public Class Settings
 
     Private Sub buttonApply_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles buttonApply.Click
 
-        If IsNumeric(textboxThrottle.Text) = False Then
+        If IsNumeric(textboxThrottle.Text) = False OrElse Math.Abs(CDbl(textboxThrottle.Text)) > Integer.MaxValue Then
             MsgBox("You must enter a valid number for the RTD Throttle Interval.", MsgBoxStyle.Exclamation)
             Return
         End If

@@ -180,6 +180,7 @@ Public Class RuleTests
 
     <Theory>
     <InlineData("Settings", "", "textboxThrottle", "abc", "buttonOK", "You must enter a valid number for the RTD Throttle Interval.")>
+    <InlineData("Settings", "", "textboxThrottle", "9e99", "buttonApply", "You must enter a valid number for the RTD Throttle Interval.")>   ' fits the box, not an Integer
     <InlineData("Settings", "", "textboxThrottle", "-5", "buttonApply", "You must enter a non-negative number for the RTD Throttle Interval.")>
     <InlineData("QuoteLink", "", "textboxQuoteLinkCellRange", "A1:", "buttonConnect", "The cell range you have entered for the location" & vbCrLf & "of the symbol information is invalid.")>
     <InlineData("QuoteLink", "", "textboxQuoteLinkPasteCell", "C0", "buttonConnect", "The cell you have entered for the insertion point" & vbCrLf & "of the quote data is invalid.")>
