@@ -215,8 +215,9 @@ Public Class ExcelHandle
                 Dim sSym As String = ExcelApp.Selection.Cells(1, 1).Text
                 i = 1
                 ' Each column is read downward from the top of the selection and stops at the
-                ' first blank cell. A gap ends the list even if the range goes further.
-                While sSym <> ""
+                ' first blank cell or at the selection's last row. A gap ends the list even if
+                ' the range goes further.
+                While sSym <> "" And i <= ExcelApp.Selection.Rows.Count
                     listSheetSym.Add(sSym)
                     sSym = ExcelApp.Selection.Cells(i + 1, 1).Text
                     i = i + 1
@@ -224,7 +225,7 @@ Public Class ExcelHandle
 
                 Dim sAcct As String = ExcelApp.Selection.Cells(1, 2).Text
                 i = 1
-                While sAcct <> ""
+                While sAcct <> "" And i <= ExcelApp.Selection.Rows.Count
                     listSheetAcct.Add(sAcct)
                     sAcct = ExcelApp.Selection.Cells(i + 1, 2).Text
                     i = i + 1
@@ -813,7 +814,8 @@ Public Class ExcelHandle
         Dim dndInfo As New DragAndDropInfo
         ' SheetChange fires for every edit, including the cells this handler writes below.
         ' Only text that decodes into at least one symbol leads to any writing.
-        dndInfo.DecodeFixString(CStr(Target.Text))
+        ' Text is Null for a block of cells whose texts differ; Convert.ToString reads that as "".
+        dndInfo.DecodeFixString(Convert.ToString(Target.Text))
 
 
         ' Symbols with no accounts become quote rows, and symbols with accounts become

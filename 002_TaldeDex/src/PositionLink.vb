@@ -219,6 +219,8 @@ Public Class PositionLink
                 ControlChars.CrLf & "Do you want to proceed?", MsgBoxStyle.YesNo)
             If msgboxResponse = MsgBoxResult.No Then
                 e.Cancel = True
+                ' The form stays open, so a Connect that led here no longer starts the link.
+                bCallExcelOnConnect = False
             End If
         End If
     End Sub

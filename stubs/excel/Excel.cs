@@ -364,8 +364,8 @@ namespace Microsoft.Office.Interop.Excel
             Ws = ws; R1 = r1; C1 = c1; R2 = r2; C2 = c2;
         }
 
-        bool Rows => C1 == 1 && C2 == Worksheet.MaxCols;
-        bool Cols => R1 == 1 && R2 == Worksheet.MaxRows;
+        bool WholeRows => C1 == 1 && C2 == Worksheet.MaxCols;
+        bool WholeCols => R1 == 1 && R2 == Worksheet.MaxRows;
 
         public Worksheet Worksheet => Ws;
         public int Row => R1;
@@ -386,6 +386,10 @@ namespace Microsoft.Office.Interop.Excel
         }
 
         public Range EntireRow => new Range(Ws, R1, 1, R2, Worksheet.MaxCols);
+        /// <summary>The same cells taken as rows: their Count is the number of rows, as in Excel.</summary>
+        public Range Rows => new Range(Ws, R1, C1, R2, C2) { byRows = true };
+        public int Count => byRows ? R2 - R1 + 1 : (R2 - R1 + 1) * (C2 - C1 + 1);
+        bool byRows;
         /// <summary>The same range; Cells(row, column) then counts from its top-left.</summary>
         public Range Cells => this;
 
@@ -422,7 +426,7 @@ namespace Microsoft.Office.Interop.Excel
         /// Raises SheetChange for this range, as Excel does.</summary>
         public object Insert(object Shift = null, object CopyOrigin = null)
         {
-            bool right = !Rows && (Cols || (!Util.Missing(Shift) && Convert.ToInt32(Shift) == (int)XlDirection.xlToRight));
+            bool right = !WholeRows && (WholeCols || (!Util.Missing(Shift) && Convert.ToInt32(Shift) == (int)XlDirection.xlToRight));
             Ws.Insert(this, right);
             return true;
         }
@@ -445,8 +449,8 @@ namespace Microsoft.Office.Interop.Excel
             bool ra = Util.Missing(RowAbsolute) || Convert.ToBoolean(RowAbsolute);
             bool ca = Util.Missing(ColumnAbsolute) || Convert.ToBoolean(ColumnAbsolute);
             Func<int, int, string> at = (r, c) => (c > 0 ? (ca ? "$" : "") + Util.ColName(c) : "") + (r > 0 ? (ra ? "$" : "") + r : "");
-            return Rows ? at(R1, 0) + ":" + at(R2, 0)
-                 : Cols ? at(0, C1) + ":" + at(0, C2)
+            return WholeRows ? at(R1, 0) + ":" + at(R2, 0)
+                 : WholeCols ? at(0, C1) + ":" + at(0, C2)
                  : R1 == R2 && C1 == C2 ? at(R1, C1) : at(R1, C1) + ":" + at(R2, C2);
         }
 
