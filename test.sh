@@ -18,7 +18,7 @@ if [ -z "${DISPLAY:-}" ]; then
   sleep 2
 fi
 passed=0 failed=0
-for dll in 001_BraveNex/tests/bin/Debug/net48/BraveNex.Tests.dll 002_TaldeDex/tests/bin/Debug/net48/TaldeDex.Tests.dll; do
+for dll in BraveNex/tests/bin/Debug/net48/BraveNex.Tests.dll TaldeDex/tests/bin/Debug/net48/TaldeDex.Tests.dll; do
   out=$(timeout 900 mono "$runner" "$dll" -noshadow -parallel none 2>&1)
   echo "$out"
   totals=$(printf '%s\n' "$out" | grep -E 'Total: [0-9]+, Errors: [0-9]+, Failed: [0-9]+' | tail -n 1)

@@ -5,6 +5,189 @@ using System.Runtime.InteropServices;
 namespace BraveNex
 {
     /// <summary>
+    /// This is a dispatch-only event interface, so the engine calls its members by DispId; the
+    /// DispId values, not the order of declaration, must stay equal to those in the type library.
+    /// </summary>
+    [InterfaceType(ComInterfaceType.InterfaceIsIDispatch)]
+    [Guid("52DA1024-3469-4260-9A71-E5ED514383B7")]
+    [ComImport]
+    [TypeLibType(TypeLibTypeFlags.FDispatchable)]
+    public interface _ISTIPositionEvents
+    {
+        /// <summary>
+        /// PreserveSig keeps the raw signature without HRESULT translation; OnSTIShutdown and all
+        /// of _ISTIQuoteEvents leave it off, so those members have the default signature handling.
+        /// </summary>
+        [MethodImpl(MethodImplOptions.PreserveSig | MethodImplOptions.InternalCall)]
+        [DispId(1)]
+        void OnSTIPositionUpdate([In]ref structSTIPositionUpdate structPositionUpdate);
+
+        [DispId(2)]
+        [MethodImpl(MethodImplOptions.InternalCall)]
+        void OnSTIShutdown();
+
+        [MethodImpl(MethodImplOptions.PreserveSig | MethodImplOptions.InternalCall)]
+        [DispId(3)]
+        void OnSTIPositionUpdateXML([In][MarshalAs(UnmanagedType.BStr)] ref string bstrPosition);
+    }
+
+    /// <summary>
+    /// These delegates are the managed handler shapes for the events above; each one's parameters
+    /// and marshalling attributes must match its interface method exactly.
+    /// </summary>
+    [ComVisible(false)]
+    public delegate void _ISTIPositionEvents_OnSTIPositionUpdateEventHandler([In] ref structSTIPositionUpdate structPositionUpdate);
+
+    [ComVisible(false)]
+    public delegate void _ISTIPositionEvents_OnSTIPositionUpdateXMLEventHandler([In][MarshalAs(UnmanagedType.BStr)] ref string bstrPosition);
+
+    /// <summary>
+    /// The quote interface declares its own OnSTIShutdown with DispId 3, so a client that sinks
+    /// both event interfaces gets a separate shutdown call from each.
+    /// </summary>
+    [ComVisible(false)]
+    public delegate void _ISTIPositionEvents_OnSTIShutdownEventHandler();
+
+    /// <summary>
+    /// Here DispIds 1 to 17 are fixed by the engine; a record callback and its XML twin carry the
+    /// same event, so a client usually handles only one form of each.
+    /// </summary>
+    [InterfaceType(ComInterfaceType.InterfaceIsIDispatch)]
+    [Guid("7482011F-7414-460B-92A8-693F1FDB8C27")]
+    [TypeLibType(TypeLibTypeFlags.FDispatchable)]
+    [ComImport]
+    public interface _ISTIQuoteEvents
+    {
+        [MethodImpl(MethodImplOptions.InternalCall)]
+        [DispId(1)]
+        void OnSTIQuoteUpdate([In]ref structSTIQuoteUpdate structQuoteUpdate);
+
+        [DispId(2)]
+        [MethodImpl(MethodImplOptions.InternalCall)]
+        void OnSTIQuoteSnap([In]ref structSTIQuoteSnap structQuoteSnap);
+
+        [MethodImpl(MethodImplOptions.InternalCall)]
+        [DispId(3)]
+        void OnSTIShutdown();
+
+        [MethodImpl(MethodImplOptions.InternalCall)]
+        [DispId(4)]
+        void OnSTIQuoteRqst([In]ref structSTIQuoteRqst structQuoteRqst);
+
+        [DispId(5)]
+        [MethodImpl(MethodImplOptions.InternalCall)]
+        void OnSTIGreeksUpdate([In]ref structSTIGreeksUpdate structGreeksUpdate);
+
+        [MethodImpl(MethodImplOptions.InternalCall)]
+        [DispId(6)]
+        void OnSTINewsUpdate([In]ref structSTINewsUpdate structNewsUpdate);
+
+        [MethodImpl(MethodImplOptions.InternalCall)]
+        [DispId(7)]
+        void OnSTIQuoteUpdateXML([In][MarshalAs(UnmanagedType.BStr)] ref string bstrQuote);
+
+        [MethodImpl(MethodImplOptions.InternalCall)]
+        [DispId(8)]
+        void OnSTIQuoteSnapXML([In][MarshalAs(UnmanagedType.BStr)] ref string bstrQuote);
+
+        [MethodImpl(MethodImplOptions.InternalCall)]
+        [DispId(9)]
+        void OnSTIQuoteRqstXML([In][MarshalAs(UnmanagedType.BStr)] ref string bstrQuote);
+
+        [MethodImpl(MethodImplOptions.InternalCall)]
+        [DispId(10)]
+        void OnSTIGreeksUpdateXML([In][MarshalAs(UnmanagedType.BStr)] ref string bstrQuote);
+
+        [DispId(11)]
+        [MethodImpl(MethodImplOptions.InternalCall)]
+        void OnSTINewsUpdateXML([In][MarshalAs(UnmanagedType.BStr)] ref string bstrQuote);
+
+        [MethodImpl(MethodImplOptions.InternalCall)]
+        [DispId(12)]
+        void OnSTIL2Update([In]ref structSTIL2Update structL2Update);
+
+        [DispId(13)]
+        [MethodImpl(MethodImplOptions.InternalCall)]
+        void OnSTIL2UpdateXML([In][MarshalAs(UnmanagedType.BStr)] ref string bstrQuote);
+
+        /// <summary>
+        /// The SafeArray holds VT_RECORD elements of structSTIL2Update, so the struct's field order
+        /// and packing must match the COM record type exactly or each element is misread; the array
+        /// is passed by reference and may be empty.
+        /// </summary>
+        [MethodImpl(MethodImplOptions.InternalCall)]
+        [DispId(14)]
+        void OnSTIL2Reply([In][MarshalAs(UnmanagedType.SafeArray, SafeArraySubType = VarEnum.VT_RECORD, SafeArrayUserDefinedSubType = typeof(structSTIL2Update))] ref Array arrayL2Update);
+
+        [MethodImpl(MethodImplOptions.InternalCall)]
+        [DispId(15)]
+        void OnSTIL2ReplyXML([In][MarshalAs(UnmanagedType.BStr)] ref string bstrQuote);
+
+        [MethodImpl(MethodImplOptions.InternalCall)]
+        [DispId(16)]
+        void OnSTIScannerUpdate([In]ref structSTIScannerUpdate structScannerUpdate);
+
+        [DispId(17)]
+        [MethodImpl(MethodImplOptions.InternalCall)]
+        void OnSTIScannerUpdateXML([In][MarshalAs(UnmanagedType.BStr)] ref string bstrQuote);
+    }
+
+    [ComVisible(false)]
+    public delegate void _ISTIQuoteEvents_OnSTIGreeksUpdateEventHandler([In] ref structSTIGreeksUpdate structGreeksUpdate);
+
+    [ComVisible(false)]
+    public delegate void _ISTIQuoteEvents_OnSTIGreeksUpdateXMLEventHandler([In][MarshalAs(UnmanagedType.BStr)] ref string bstrQuote);
+
+    /// <summary>
+    /// The marshalling attributes repeat the SafeArray of structSTIL2Update records from
+    /// OnSTIL2Reply so that both signatures stay identical.
+    /// </summary>
+    [ComVisible(false)]
+    public delegate void _ISTIQuoteEvents_OnSTIL2ReplyEventHandler([In][MarshalAs(UnmanagedType.SafeArray, SafeArraySubType = VarEnum.VT_RECORD, SafeArrayUserDefinedSubType = typeof(structSTIL2Update))] ref Array arrayL2Update);
+
+    [ComVisible(false)]
+    public delegate void _ISTIQuoteEvents_OnSTIL2ReplyXMLEventHandler([In][MarshalAs(UnmanagedType.BStr)] ref string bstrQuote);
+
+    [ComVisible(false)]
+    public delegate void _ISTIQuoteEvents_OnSTIL2UpdateEventHandler([In] ref structSTIL2Update structL2Update);
+
+    [ComVisible(false)]
+    public delegate void _ISTIQuoteEvents_OnSTIL2UpdateXMLEventHandler([In][MarshalAs(UnmanagedType.BStr)] ref string bstrQuote);
+
+    [ComVisible(false)]
+    public delegate void _ISTIQuoteEvents_OnSTINewsUpdateEventHandler([In] ref structSTINewsUpdate structNewsUpdate);
+
+    [ComVisible(false)]
+    public delegate void _ISTIQuoteEvents_OnSTINewsUpdateXMLEventHandler([In][MarshalAs(UnmanagedType.BStr)] ref string bstrQuote);
+
+    [ComVisible(false)]
+    public delegate void _ISTIQuoteEvents_OnSTIQuoteRqstEventHandler([In] ref structSTIQuoteRqst structQuoteRqst);
+
+    [ComVisible(false)]
+    public delegate void _ISTIQuoteEvents_OnSTIQuoteRqstXMLEventHandler([In][MarshalAs(UnmanagedType.BStr)] ref string bstrQuote);
+
+    [ComVisible(false)]
+    public delegate void _ISTIQuoteEvents_OnSTIQuoteSnapEventHandler([In] ref structSTIQuoteSnap structQuoteSnap);
+
+    [ComVisible(false)]
+    public delegate void _ISTIQuoteEvents_OnSTIQuoteSnapXMLEventHandler([In][MarshalAs(UnmanagedType.BStr)] ref string bstrQuote);
+
+    [ComVisible(false)]
+    public delegate void _ISTIQuoteEvents_OnSTIQuoteUpdateEventHandler([In] ref structSTIQuoteUpdate structQuoteUpdate);
+
+    [ComVisible(false)]
+    public delegate void _ISTIQuoteEvents_OnSTIQuoteUpdateXMLEventHandler([In][MarshalAs(UnmanagedType.BStr)] ref string bstrQuote);
+
+    [ComVisible(false)]
+    public delegate void _ISTIQuoteEvents_OnSTIScannerUpdateEventHandler([In] ref structSTIScannerUpdate structScannerUpdate);
+
+    [ComVisible(false)]
+    public delegate void _ISTIQuoteEvents_OnSTIScannerUpdateXMLEventHandler([In][MarshalAs(UnmanagedType.BStr)] ref string bstrQuote);
+
+    [ComVisible(false)]
+    public delegate void _ISTIQuoteEvents_OnSTIShutdownEventHandler();
+
+    /// <summary>
     /// Dispatch-only book events; the Guid is the IID the book provider asks the container for, and the DispIds follow the order of the sink helper's methods.
     /// </summary>
     [InterfaceType(ComInterfaceType.InterfaceIsIDispatch)]
@@ -335,47 +518,5 @@ namespace BraveNex
         event _ISTIAcctMaintEvents_OnSTIShutdownEventHandler OnSTIShutdown;
 
         event _ISTIAcctMaintEvents_OnSTIAcctUpdateXMLEventHandler OnSTIAcctUpdateXML;
-    }
-
-    /// <summary>
-    /// Quote requests: a symbol on an exchange, market-data indicator messages, and dropping every
-    /// registration of this object.
-    /// </summary>
-    public interface ISTIQuote
-    {
-        void RegisterQuote([MarshalAs(UnmanagedType.BStr), In] string bstrSymbol, [MarshalAs(UnmanagedType.BStr), In] string bstrExch);
-
-        void RegisterMdxEx([In] ref structSTIMdxRegEx pStruct);
-
-        void DeRegisterAllQuotes();
-    }
-
-    /// <summary>
-    /// Position requests: every position as a snapshot and then each change, or one position by
-    /// symbol, instrument and account.
-    /// </summary>
-    public interface ISTIPosition
-    {
-        void RegisterForPositions();
-
-        void DeRegisterPositions();
-
-        structSTIPositionUpdate GetPositionInfoStruct([MarshalAs(UnmanagedType.BStr), In] string bstrSym, [MarshalAs(UnmanagedType.BStr), In] string bstrInstrument, [MarshalAs(UnmanagedType.BStr), In] string bstrAcct);
-    }
-
-    /// <summary>
-    /// The coclass interfaces: a client declares its variables with these, and the platform's
-    /// classes behind them implement the requests together with the events.
-    /// </summary>
-    public interface STIApp : ISTIApp
-    {
-    }
-
-    public interface STIQuote : ISTIQuote, _ISTIQuoteEvents_Event
-    {
-    }
-
-    public interface STIPosition : ISTIPosition, _ISTIPositionEvents_Event
-    {
     }
 }
