@@ -9,7 +9,7 @@ namespace BraveNex
 	/// Method order and DispId values must match the COM interface, since calls bind to vtable
 	/// slots and ids.
 	/// </summary>
-	[ComImport, Guid("2265E0D0-4EB6-11DE-8A39-0800200C9A66"), TypeLibType((short)0x1040)]
+	[ComImport, Guid("2265E0D0-4EB6-11DE-8A39-0800200C9A66"), TypeLibType(TypeLibTypeFlags.FDual | TypeLibTypeFlags.FDispatchable)]
 	public interface ISTIAcctMaint
 	{
 		[MethodImpl(MethodImplOptions.InternalCall), DispId(1)]

@@ -9,7 +9,7 @@ namespace BraveNex
 	/// Method order and DispId values must match the COM interface, since calls bind to vtable
 	/// slots and ids.
 	/// </summary>
-	[ComImport, Guid("4C21CF91-E578-460A-9AA5-F95A24D7B69A"), TypeLibType((short)0x1040)]
+	[ComImport, Guid("4C21CF91-E578-460A-9AA5-F95A24D7B69A"), TypeLibType(TypeLibTypeFlags.FDual | TypeLibTypeFlags.FDispatchable)]
 	public interface ISTIApp
 	{
 		[MethodImpl(MethodImplOptions.InternalCall), DispId(1)]

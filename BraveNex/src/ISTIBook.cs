@@ -9,7 +9,7 @@ namespace BraveNex
 	/// Method order and DispId values must match the COM interface, since calls bind to vtable
 	/// slots and ids.
 	/// </summary>
-	[ComImport, Guid("74871167-237A-458A-8809-DC75AC53994C"), TypeLibType((short)0x1040)]
+	[ComImport, Guid("74871167-237A-458A-8809-DC75AC53994C"), TypeLibType(TypeLibTypeFlags.FDual | TypeLibTypeFlags.FDispatchable)]
 	public interface ISTIBook
 	{
 		[MethodImpl(MethodImplOptions.InternalCall), DispId(1)]

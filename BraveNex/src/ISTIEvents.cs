@@ -9,7 +9,7 @@ namespace BraveNex
 	/// Method order and DispId values must match the COM interface, since calls bind to vtable
 	/// slots and ids.
 	/// </summary>
-	[ComImport, Guid("18A8B57B-D223-4796-9948-E2426ED7C9E7"), TypeLibType((short)0x1040)]
+	[ComImport, Guid("18A8B57B-D223-4796-9948-E2426ED7C9E7"), TypeLibType(TypeLibTypeFlags.FDual | TypeLibTypeFlags.FDispatchable)]
 	public interface ISTIEvents
 	{
 		/// <summary>

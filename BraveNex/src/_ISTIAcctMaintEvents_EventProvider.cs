@@ -16,9 +16,9 @@ namespace BraveNex
             IConnectionPoint pConnectionPoint = null;
             // This interface id is passed to FindConnectionPoint to select the container's
             // outgoing event interface.
-            Guid g = new Guid(0x66246b80, 0x4eba, 0x11de, 0x8a, 0x39, 8, 0, 0x20, 12, 0x9a, 0x66);
+            Guid g = typeof(_ISTIAcctMaintEvents).GUID;
             m_ConnectionPointContainer.FindConnectionPoint(ref g, out pConnectionPoint);
-            m_ConnectionPoint = (IConnectionPoint)pConnectionPoint;
+            m_ConnectionPoint = pConnectionPoint;
             // The list starts fresh on every Init, because the last removal sets it to null.
             m_aEventSinkHelpers = new ArrayList();
         }

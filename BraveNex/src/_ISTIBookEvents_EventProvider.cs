@@ -18,15 +18,15 @@ namespace BraveNex
 
         /// <summary>
         /// Runs on the first add, and again on the first add after the last handler was removed.
-        /// The list is recreated empty each time. The byte array is the interface ID used to look
-        /// up the connection point.
+        /// The list is recreated empty each time. The event interface's ID looks up the
+        /// connection point.
         /// </summary>
         private void Init()
         {
             IConnectionPoint pCP = null;
-            Guid tmpGuid = new Guid(new byte[] { 0x89, 0x43, 0xb4, 0x9d, 0x8c, 0xec, 0xe9, 0x4d, 0xbd, 0x52, 0x84, 0x3c, 0x33, 0xd6, 0x74, 0x84 });
+            Guid tmpGuid = typeof(_ISTIBookEvents).GUID;
             m_ConnectionPointContainer.FindConnectionPoint(ref tmpGuid, out pCP);
-            m_ConnectionPoint = (IConnectionPoint)pCP;         
+            m_ConnectionPoint = pCP;         
             m_aEventSinkHelpers = new ArrayList();            
         }
 
@@ -66,7 +66,7 @@ namespace BraveNex
                         // Sinks made for the other events hold null here and are skipped. Only the
                         // first equal sink is removed, so a handler added twice needs two
                         // removals.
-                        if (null != sinkHelper.m_OnSTIBookUpdateDelegate && sinkHelper.m_OnSTIBookUpdateDelegate.Equals (value) == true)
+                        if (null != sinkHelper.m_OnSTIBookUpdateDelegate && sinkHelper.m_OnSTIBookUpdateDelegate.Equals(value))
                         {
                             m_aEventSinkHelpers.RemoveAt(i);
                             m_ConnectionPoint.Unadvise(sinkHelper.m_dwCookie);
@@ -114,7 +114,7 @@ namespace BraveNex
                     for (int i = 0; i < count; i++)
                     {
                         _ISTIBookEvents_SinkHelper sinkHelper = (_ISTIBookEvents_SinkHelper)m_aEventSinkHelpers[i];
-                        if (null != sinkHelper.m_OnSTIShutdownDelegate && sinkHelper.m_OnSTIShutdownDelegate.Equals (value) == true)
+                        if (null != sinkHelper.m_OnSTIShutdownDelegate && sinkHelper.m_OnSTIShutdownDelegate.Equals(value))
                         {
                             m_aEventSinkHelpers.RemoveAt(i);
                             m_ConnectionPoint.Unadvise(sinkHelper.m_dwCookie);
@@ -157,7 +157,7 @@ namespace BraveNex
                     for (int i = 0; i < count; i++)
                     {
                         _ISTIBookEvents_SinkHelper sinkHelper = (_ISTIBookEvents_SinkHelper)m_aEventSinkHelpers[i];
-                        if (null != sinkHelper.m_OnSTIBookUpdateXMLDelegate && sinkHelper.m_OnSTIBookUpdateXMLDelegate.Equals (value) == true)
+                        if (null != sinkHelper.m_OnSTIBookUpdateXMLDelegate && sinkHelper.m_OnSTIBookUpdateXMLDelegate.Equals(value))
                         {
                             m_aEventSinkHelpers.RemoveAt(i);
                             m_ConnectionPoint.Unadvise(sinkHelper.m_dwCookie);

@@ -36,27 +36,11 @@ namespace BraveNex
 			// Interface ID of the event interface whose connection point is requested. It must
 			// match the interface the sink helper implements, or the source will not call the
 			// sink.
-			tempGuid = new System.Guid(new byte[]{
-                62,
-                159,
-                43,
-                25,
-                57,
-                223,
-                165,
-                65,
-                149,
-                224,
-                3,
-                51,
-                176,
-                97,
-                202,
-                184 });
+			tempGuid = typeof(_ISTIEventsEvents).GUID;
 			// A failing HRESULT surfaces here as an exception, so m_ConnectionPoint stays null and
 			// the next subscription tries the lookup again.
 			this.m_ConnectionPointContainer.FindConnectionPoint(ref tempGuid, out tempConnectionPoint);
-			this.m_ConnectionPoint = (System.Runtime.InteropServices.ComTypes.IConnectionPoint)tempConnectionPoint;
+			this.m_ConnectionPoint = tempConnectionPoint;
 			// A fresh list for each new connection. The previous one was dropped when its last
 			// helper was removed.
 			this.m_aEventSinkHelpers = new System.Collections.ArrayList();

@@ -18,15 +18,15 @@ namespace BraveNex
 
         /// <summary>
         /// Called lazily from every add when no connection point is held, including after the last
-        /// handler was removed. The list always starts empty here. The byte array is the interface
-        /// ID passed to FindConnectionPoint.
+        /// handler was removed. The list always starts empty here. The event interface's
+        /// ID is passed to FindConnectionPoint.
         /// </summary>
         private void Init()
         {
             IConnectionPoint pCP = null;
-            Guid tmpGuid = new Guid(new byte[] { 0x24, 0x10, 0xda, 0x52, 0x69, 0x34, 0x60, 0x42, 0x9a, 0x71, 0xe5, 0xed, 0x51, 0x43, 0x83, 0xb7 });
+            Guid tmpGuid = typeof(_ISTIPositionEvents).GUID;
             m_ConnectionPointContainer.FindConnectionPoint(ref tmpGuid, out pCP);
-            m_ConnectionPoint = (IConnectionPoint)pCP;         
+            m_ConnectionPoint = pCP;         
             m_aEventSinkHelpers = new ArrayList();            
         }
 
@@ -67,7 +67,7 @@ namespace BraveNex
                         _ISTIPositionEvents_SinkHelper sinkHelper = (_ISTIPositionEvents_SinkHelper)m_aEventSinkHelpers[i];
                         // Sinks created for the shutdown or XML events leave this field null and
                         // are skipped. A handler not found leaves everything unchanged.
-                        if (null != sinkHelper.m_OnSTIPositionUpdateDelegate && sinkHelper.m_OnSTIPositionUpdateDelegate.Equals (value) == true)
+                        if (null != sinkHelper.m_OnSTIPositionUpdateDelegate && sinkHelper.m_OnSTIPositionUpdateDelegate.Equals(value))
                         {
                             m_aEventSinkHelpers.RemoveAt(i);
                             m_ConnectionPoint.Unadvise(sinkHelper.m_dwCookie);
@@ -117,7 +117,7 @@ namespace BraveNex
                         _ISTIPositionEvents_SinkHelper sinkHelper = (_ISTIPositionEvents_SinkHelper)m_aEventSinkHelpers[i];
                         // Matching is by delegate equality, and only one sink is removed per call
                         // even if the same handler was added several times.
-                        if (null != sinkHelper.m_OnSTIShutdownDelegate && sinkHelper.m_OnSTIShutdownDelegate.Equals (value) == true)
+                        if (null != sinkHelper.m_OnSTIShutdownDelegate && sinkHelper.m_OnSTIShutdownDelegate.Equals(value))
                         {
                             m_aEventSinkHelpers.RemoveAt(i);
                             m_ConnectionPoint.Unadvise(sinkHelper.m_dwCookie);
@@ -160,7 +160,7 @@ namespace BraveNex
                     for (int i = 0; i < count; i++)
                     {
                         _ISTIPositionEvents_SinkHelper sinkHelper = (_ISTIPositionEvents_SinkHelper)m_aEventSinkHelpers[i];
-                        if (null != sinkHelper.m_OnSTIPositionUpdateXMLDelegate && sinkHelper.m_OnSTIPositionUpdateXMLDelegate.Equals (value) == true)
+                        if (null != sinkHelper.m_OnSTIPositionUpdateXMLDelegate && sinkHelper.m_OnSTIPositionUpdateXMLDelegate.Equals(value))
                         {
                             m_aEventSinkHelpers.RemoveAt(i);
                             m_ConnectionPoint.Unadvise(sinkHelper.m_dwCookie);

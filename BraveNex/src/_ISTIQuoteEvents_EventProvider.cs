@@ -39,25 +39,9 @@ namespace BraveNex {
             System.Runtime.InteropServices.ComTypes.IConnectionPoint pConnectionPoint = null;
             // The interface ID of the event interface whose connection point is requested. It must
             // match the source interface the COM component exposes, or FindConnectionPoint fails.
-            System.Guid tmpGuid = new System.Guid(new byte[] {
-            31,
-            1,
-            130,
-            116,
-            20,
-            116,
-            11,
-            70,
-            146,
-            168,
-            105,
-            63,
-            31,
-            219,
-            140,
-            39});
+            System.Guid tmpGuid = typeof(_ISTIQuoteEvents).GUID;
             m_ConnectionPointContainer.FindConnectionPoint(ref tmpGuid, out pConnectionPoint);
-            m_ConnectionPoint = ((System.Runtime.InteropServices.ComTypes.IConnectionPoint)(pConnectionPoint));
+            m_ConnectionPoint = pConnectionPoint;
             // A fresh list is made on every Init, because the last removal sets the list to null
             // together with the connection point.
             m_aEventSinkHelpers = new ArrayList();
@@ -67,14 +51,14 @@ namespace BraveNex {
         /// Subscribes a handler for quote updates. Adding the same delegate twice makes two helpers
         /// and two COM connections, and each needs its own remove.
         /// </summary>
-        public void add_OnSTIQuoteUpdate(_ISTIQuoteEvents_OnSTIQuoteUpdateEventHandler e) {
+        public void add_OnSTIQuoteUpdate(_ISTIQuoteEvents_OnSTIQuoteUpdateEventHandler handler) {
             try {
                 // Every add and remove of every event takes this same lock. Changes to the list,
                 // the connection point and the cookies are therefore serialized across all events.
                 Monitor.Enter(this);
                 int cookie;
                 _ISTIQuoteEvents_SinkHelper tmpSinkHelper;
-                if ((m_ConnectionPoint == null)) {
+                if (m_ConnectionPoint == null) {
                     this.Init();
                 }
                 tmpSinkHelper = new _ISTIQuoteEvents_SinkHelper();
@@ -87,7 +71,7 @@ namespace BraveNex {
                 tmpSinkHelper.m_dwCookie = cookie;
                 // The delegate is assigned after Advise, so until this line the new helper holds
                 // no handler for this event.
-                tmpSinkHelper.m_OnSTIQuoteUpdateDelegate = e;
+                tmpSinkHelper.m_OnSTIQuoteUpdateDelegate = handler;
                 m_aEventSinkHelpers.Add(tmpSinkHelper);
             }
             finally {
@@ -96,37 +80,37 @@ namespace BraveNex {
         }
         
         /// <summary>
-        /// Unsubscribes the first helper whose quote-update delegate equals e. An unknown delegate,
-        /// or a call made when nothing is subscribed, changes nothing.
+        /// Unsubscribes the first helper whose quote-update delegate equals handler. An unknown
+        /// delegate, or a call made when nothing is subscribed, changes nothing.
         /// </summary>
-        public void remove_OnSTIQuoteUpdate(_ISTIQuoteEvents_OnSTIQuoteUpdateEventHandler e) {
+        public void remove_OnSTIQuoteUpdate(_ISTIQuoteEvents_OnSTIQuoteUpdateEventHandler handler) {
             try {
                 Monitor.Enter(this);
-                if ((m_aEventSinkHelpers != null)) {
+                if (m_aEventSinkHelpers != null) {
                     _ISTIQuoteEvents_SinkHelper tmpSinkHelper;
-                    // fcount is the count before removal. It decides whether this removal empties
-                    // the list. For example, with 3 helpers fcount is 3, one is removed, 2 remain
-                    // and the connection point is kept. With 1 helper fcount is 1 and the list
+                    // count is read before removal. It decides whether this removal empties
+                    // the list. For example, with 3 helpers count is 3, one is removed, 2 remain
+                    // and the connection point is kept. With 1 helper count is 1 and the list
                     // becomes empty.
-                    int index, fcount = m_aEventSinkHelpers.Count;
-                    for (index = 0; (index < fcount); index = (index + 1)) {
-                        tmpSinkHelper = ((_ISTIQuoteEvents_SinkHelper)(m_aEventSinkHelpers[index]));
+                    int index, count = m_aEventSinkHelpers.Count;
+                    for (index = 0; index < count; index++) {
+                        tmpSinkHelper = (_ISTIQuoteEvents_SinkHelper)m_aEventSinkHelpers[index];
                         // Only the field for this event is compared. Helpers made by other add
                         // methods leave it null and are skipped.
-                        if (((((tmpSinkHelper.m_OnSTIQuoteUpdateDelegate != null) 
-                                    && tmpSinkHelper.m_OnSTIQuoteUpdateDelegate.Equals(e)) == true) 
-                                    && (m_ConnectionPoint != null))) {
+                        if (tmpSinkHelper.m_OnSTIQuoteUpdateDelegate != null
+                                    && tmpSinkHelper.m_OnSTIQuoteUpdateDelegate.Equals(handler)
+                                    && m_ConnectionPoint != null) {
                             // The entry is removed before Unadvise. If Unadvise throws, the helper
                             // is already gone from the list.
                             m_aEventSinkHelpers.RemoveAt(index);
                             m_ConnectionPoint.Unadvise(tmpSinkHelper.m_dwCookie);
                             // Other subscriptions still use the connection point, so it is kept.
-                            if ((fcount > 1)) {
+                            if (count > 1) {
                                 break;
                             }
                             // That was the only subscription. The connection point is released and
                             // both fields are cleared, so the next add runs Init again.
-                            Marshal.ReleaseComObject((object)m_ConnectionPoint);
+                            Marshal.ReleaseComObject(m_ConnectionPoint);
                             m_ConnectionPoint = null;
                             m_aEventSinkHelpers = null;
                             // Only one matching helper is removed per call, even if the same
@@ -145,19 +129,19 @@ namespace BraveNex {
         /// Subscribes a handler for quote snapshots, using the same steps and rules as
         /// add_OnSTIQuoteUpdate.
         /// </summary>
-        public void add_OnSTIQuoteSnap(_ISTIQuoteEvents_OnSTIQuoteSnapEventHandler e) {
+        public void add_OnSTIQuoteSnap(_ISTIQuoteEvents_OnSTIQuoteSnapEventHandler handler) {
             try {
                 Monitor.Enter(this);
                 int cookie;
                 _ISTIQuoteEvents_SinkHelper tmpSinkHelper;
-                if ((m_ConnectionPoint == null)) {
+                if (m_ConnectionPoint == null) {
                     this.Init();
                 }
                 tmpSinkHelper = new _ISTIQuoteEvents_SinkHelper();
                 cookie = 0;
                 m_ConnectionPoint.Advise(tmpSinkHelper, out cookie);
                 tmpSinkHelper.m_dwCookie = cookie;
-                tmpSinkHelper.m_OnSTIQuoteSnapDelegate = e;
+                tmpSinkHelper.m_OnSTIQuoteSnapDelegate = handler;
                 m_aEventSinkHelpers.Add(tmpSinkHelper);
             }
             finally {
@@ -169,23 +153,23 @@ namespace BraveNex {
         /// Removes one quote-snapshot subscription. The last removal of any event releases the
         /// shared connection point.
         /// </summary>
-        public void remove_OnSTIQuoteSnap(_ISTIQuoteEvents_OnSTIQuoteSnapEventHandler e) {
+        public void remove_OnSTIQuoteSnap(_ISTIQuoteEvents_OnSTIQuoteSnapEventHandler handler) {
             try {
                 Monitor.Enter(this);
-                if ((m_aEventSinkHelpers != null)) {
+                if (m_aEventSinkHelpers != null) {
                     _ISTIQuoteEvents_SinkHelper tmpSinkHelper;
-                    int index, fcount = m_aEventSinkHelpers.Count;
-                    for (index = 0; (index < fcount); index = (index + 1)) {
-                        tmpSinkHelper = ((_ISTIQuoteEvents_SinkHelper)(m_aEventSinkHelpers[index]));
-                        if (((((tmpSinkHelper.m_OnSTIQuoteSnapDelegate != null) 
-                                    && tmpSinkHelper.m_OnSTIQuoteSnapDelegate.Equals(e)) == true) 
-                                    && (m_ConnectionPoint != null))) {
+                    int index, count = m_aEventSinkHelpers.Count;
+                    for (index = 0; index < count; index++) {
+                        tmpSinkHelper = (_ISTIQuoteEvents_SinkHelper)m_aEventSinkHelpers[index];
+                        if (tmpSinkHelper.m_OnSTIQuoteSnapDelegate != null
+                                    && tmpSinkHelper.m_OnSTIQuoteSnapDelegate.Equals(handler)
+                                    && m_ConnectionPoint != null) {
                             m_aEventSinkHelpers.RemoveAt(index);
                             m_ConnectionPoint.Unadvise(tmpSinkHelper.m_dwCookie);
-                            if ((fcount > 1)) {
+                            if (count > 1) {
                                 break;
                             }
-                            Marshal.ReleaseComObject((object)m_ConnectionPoint);
+                            Marshal.ReleaseComObject(m_ConnectionPoint);
                             m_ConnectionPoint = null;
                             m_aEventSinkHelpers = null;
                             break;
@@ -202,19 +186,19 @@ namespace BraveNex {
         /// Subscribes a handler for shutdown notices. It shares the connection point and helper
         /// list with all other events.
         /// </summary>
-        public void add_OnSTIShutdown(_ISTIQuoteEvents_OnSTIShutdownEventHandler e) {
+        public void add_OnSTIShutdown(_ISTIQuoteEvents_OnSTIShutdownEventHandler handler) {
             try {
                 Monitor.Enter(this);
                 int cookie;
                 _ISTIQuoteEvents_SinkHelper tmpSinkHelper;
-                if ((m_ConnectionPoint == null)) {
+                if (m_ConnectionPoint == null) {
                     this.Init();
                 }
                 tmpSinkHelper = new _ISTIQuoteEvents_SinkHelper();
                 cookie = 0;
                 m_ConnectionPoint.Advise(tmpSinkHelper, out cookie);
                 tmpSinkHelper.m_dwCookie = cookie;
-                tmpSinkHelper.m_OnSTIShutdownDelegate = e;
+                tmpSinkHelper.m_OnSTIShutdownDelegate = handler;
                 m_aEventSinkHelpers.Add(tmpSinkHelper);
             }
             finally {
@@ -225,23 +209,23 @@ namespace BraveNex {
         /// <summary>
         /// Removes one shutdown subscription, matched by delegate equality.
         /// </summary>
-        public void remove_OnSTIShutdown(_ISTIQuoteEvents_OnSTIShutdownEventHandler e) {
+        public void remove_OnSTIShutdown(_ISTIQuoteEvents_OnSTIShutdownEventHandler handler) {
             try {
                 Monitor.Enter(this);
-                if ((m_aEventSinkHelpers != null)) {
+                if (m_aEventSinkHelpers != null) {
                     _ISTIQuoteEvents_SinkHelper tmpSinkHelper;
-                    int index, fcount = m_aEventSinkHelpers.Count;
-                    for (index = 0; (index < fcount); index = (index + 1)) {
-                        tmpSinkHelper = ((_ISTIQuoteEvents_SinkHelper)(m_aEventSinkHelpers[index]));
-                        if (((((tmpSinkHelper.m_OnSTIShutdownDelegate != null) 
-                                    && tmpSinkHelper.m_OnSTIShutdownDelegate.Equals(e)) == true) 
-                                    && (m_ConnectionPoint != null))) {
+                    int index, count = m_aEventSinkHelpers.Count;
+                    for (index = 0; index < count; index++) {
+                        tmpSinkHelper = (_ISTIQuoteEvents_SinkHelper)m_aEventSinkHelpers[index];
+                        if (tmpSinkHelper.m_OnSTIShutdownDelegate != null
+                                    && tmpSinkHelper.m_OnSTIShutdownDelegate.Equals(handler)
+                                    && m_ConnectionPoint != null) {
                             m_aEventSinkHelpers.RemoveAt(index);
                             m_ConnectionPoint.Unadvise(tmpSinkHelper.m_dwCookie);
-                            if ((fcount > 1)) {
+                            if (count > 1) {
                                 break;
                             }
-                            Marshal.ReleaseComObject((object)m_ConnectionPoint);
+                            Marshal.ReleaseComObject(m_ConnectionPoint);
                             m_ConnectionPoint = null;
                             m_aEventSinkHelpers = null;
                             break;
@@ -257,19 +241,19 @@ namespace BraveNex {
         /// <summary>
         /// Subscribes a handler for quote requests. Each call adds one COM connection.
         /// </summary>
-        public void add_OnSTIQuoteRqst(_ISTIQuoteEvents_OnSTIQuoteRqstEventHandler e) {
+        public void add_OnSTIQuoteRqst(_ISTIQuoteEvents_OnSTIQuoteRqstEventHandler handler) {
             try {
                 Monitor.Enter(this);
                 int cookie;
                 _ISTIQuoteEvents_SinkHelper tmpSinkHelper;
-                if ((m_ConnectionPoint == null)) {
+                if (m_ConnectionPoint == null) {
                     this.Init();
                 }
                 tmpSinkHelper = new _ISTIQuoteEvents_SinkHelper();
                 cookie = 0;
                 m_ConnectionPoint.Advise(tmpSinkHelper, out cookie);
                 tmpSinkHelper.m_dwCookie = cookie;
-                tmpSinkHelper.m_OnSTIQuoteRqstDelegate = e;
+                tmpSinkHelper.m_OnSTIQuoteRqstDelegate = handler;
                 m_aEventSinkHelpers.Add(tmpSinkHelper);
             }
             finally {
@@ -280,23 +264,23 @@ namespace BraveNex {
         /// <summary>
         /// Removes one quote-request subscription, matched by delegate equality.
         /// </summary>
-        public void remove_OnSTIQuoteRqst(_ISTIQuoteEvents_OnSTIQuoteRqstEventHandler e) {
+        public void remove_OnSTIQuoteRqst(_ISTIQuoteEvents_OnSTIQuoteRqstEventHandler handler) {
             try {
                 Monitor.Enter(this);
-                if ((m_aEventSinkHelpers != null)) {
+                if (m_aEventSinkHelpers != null) {
                     _ISTIQuoteEvents_SinkHelper tmpSinkHelper;
-                    int index, fcount = m_aEventSinkHelpers.Count;
-                    for (index = 0; (index < fcount); index = (index + 1)) {
-                        tmpSinkHelper = ((_ISTIQuoteEvents_SinkHelper)(m_aEventSinkHelpers[index]));
-                        if (((((tmpSinkHelper.m_OnSTIQuoteRqstDelegate != null) 
-                                    && tmpSinkHelper.m_OnSTIQuoteRqstDelegate.Equals(e)) == true) 
-                                    && (m_ConnectionPoint != null))) {
+                    int index, count = m_aEventSinkHelpers.Count;
+                    for (index = 0; index < count; index++) {
+                        tmpSinkHelper = (_ISTIQuoteEvents_SinkHelper)m_aEventSinkHelpers[index];
+                        if (tmpSinkHelper.m_OnSTIQuoteRqstDelegate != null
+                                    && tmpSinkHelper.m_OnSTIQuoteRqstDelegate.Equals(handler)
+                                    && m_ConnectionPoint != null) {
                             m_aEventSinkHelpers.RemoveAt(index);
                             m_ConnectionPoint.Unadvise(tmpSinkHelper.m_dwCookie);
-                            if ((fcount > 1)) {
+                            if (count > 1) {
                                 break;
                             }
-                            Marshal.ReleaseComObject((object)m_ConnectionPoint);
+                            Marshal.ReleaseComObject(m_ConnectionPoint);
                             m_ConnectionPoint = null;
                             m_aEventSinkHelpers = null;
                             break;
@@ -312,19 +296,19 @@ namespace BraveNex {
         /// <summary>
         /// Subscribes a handler for option greeks updates.
         /// </summary>
-        public void add_OnSTIGreeksUpdate(_ISTIQuoteEvents_OnSTIGreeksUpdateEventHandler e) {
+        public void add_OnSTIGreeksUpdate(_ISTIQuoteEvents_OnSTIGreeksUpdateEventHandler handler) {
             try {
                 Monitor.Enter(this);
                 int cookie;
                 _ISTIQuoteEvents_SinkHelper tmpSinkHelper;
-                if ((m_ConnectionPoint == null)) {
+                if (m_ConnectionPoint == null) {
                     this.Init();
                 }
                 tmpSinkHelper = new _ISTIQuoteEvents_SinkHelper();
                 cookie = 0;
                 m_ConnectionPoint.Advise(tmpSinkHelper, out cookie);
                 tmpSinkHelper.m_dwCookie = cookie;
-                tmpSinkHelper.m_OnSTIGreeksUpdateDelegate = e;
+                tmpSinkHelper.m_OnSTIGreeksUpdateDelegate = handler;
                 m_aEventSinkHelpers.Add(tmpSinkHelper);
             }
             finally {
@@ -336,23 +320,23 @@ namespace BraveNex {
         /// Removes one greeks subscription. If it was the only helper of any kind, the connection
         /// point is released.
         /// </summary>
-        public void remove_OnSTIGreeksUpdate(_ISTIQuoteEvents_OnSTIGreeksUpdateEventHandler e) {
+        public void remove_OnSTIGreeksUpdate(_ISTIQuoteEvents_OnSTIGreeksUpdateEventHandler handler) {
             try {
                 Monitor.Enter(this);
-                if ((m_aEventSinkHelpers != null)) {
+                if (m_aEventSinkHelpers != null) {
                     _ISTIQuoteEvents_SinkHelper tmpSinkHelper;
-                    int index, fcount = m_aEventSinkHelpers.Count;
-                    for (index = 0; (index < fcount); index = (index + 1)) {
-                        tmpSinkHelper = ((_ISTIQuoteEvents_SinkHelper)(m_aEventSinkHelpers[index]));
-                        if (((((tmpSinkHelper.m_OnSTIGreeksUpdateDelegate != null) 
-                                    && tmpSinkHelper.m_OnSTIGreeksUpdateDelegate.Equals(e)) == true) 
-                                    && (m_ConnectionPoint != null))) {
+                    int index, count = m_aEventSinkHelpers.Count;
+                    for (index = 0; index < count; index++) {
+                        tmpSinkHelper = (_ISTIQuoteEvents_SinkHelper)m_aEventSinkHelpers[index];
+                        if (tmpSinkHelper.m_OnSTIGreeksUpdateDelegate != null
+                                    && tmpSinkHelper.m_OnSTIGreeksUpdateDelegate.Equals(handler)
+                                    && m_ConnectionPoint != null) {
                             m_aEventSinkHelpers.RemoveAt(index);
                             m_ConnectionPoint.Unadvise(tmpSinkHelper.m_dwCookie);
-                            if ((fcount > 1)) {
+                            if (count > 1) {
                                 break;
                             }
-                            Marshal.ReleaseComObject((object)m_ConnectionPoint);
+                            Marshal.ReleaseComObject(m_ConnectionPoint);
                             m_ConnectionPoint = null;
                             m_aEventSinkHelpers = null;
                             break;
@@ -368,19 +352,19 @@ namespace BraveNex {
         /// <summary>
         /// Subscribes a handler for news updates.
         /// </summary>
-        public void add_OnSTINewsUpdate(_ISTIQuoteEvents_OnSTINewsUpdateEventHandler e) {
+        public void add_OnSTINewsUpdate(_ISTIQuoteEvents_OnSTINewsUpdateEventHandler handler) {
             try {
                 Monitor.Enter(this);
                 int cookie;
                 _ISTIQuoteEvents_SinkHelper tmpSinkHelper;
-                if ((m_ConnectionPoint == null)) {
+                if (m_ConnectionPoint == null) {
                     this.Init();
                 }
                 tmpSinkHelper = new _ISTIQuoteEvents_SinkHelper();
                 cookie = 0;
                 m_ConnectionPoint.Advise(tmpSinkHelper, out cookie);
                 tmpSinkHelper.m_dwCookie = cookie;
-                tmpSinkHelper.m_OnSTINewsUpdateDelegate = e;
+                tmpSinkHelper.m_OnSTINewsUpdateDelegate = handler;
                 m_aEventSinkHelpers.Add(tmpSinkHelper);
             }
             finally {
@@ -391,23 +375,23 @@ namespace BraveNex {
         /// <summary>
         /// Removes one news subscription, matched by delegate equality.
         /// </summary>
-        public void remove_OnSTINewsUpdate(_ISTIQuoteEvents_OnSTINewsUpdateEventHandler e) {
+        public void remove_OnSTINewsUpdate(_ISTIQuoteEvents_OnSTINewsUpdateEventHandler handler) {
             try {
                 Monitor.Enter(this);
-                if ((m_aEventSinkHelpers != null)) {
+                if (m_aEventSinkHelpers != null) {
                     _ISTIQuoteEvents_SinkHelper tmpSinkHelper;
-                    int index, fcount = m_aEventSinkHelpers.Count;
-                    for (index = 0; (index < fcount); index = (index + 1)) {
-                        tmpSinkHelper = ((_ISTIQuoteEvents_SinkHelper)(m_aEventSinkHelpers[index]));
-                        if (((((tmpSinkHelper.m_OnSTINewsUpdateDelegate != null) 
-                                    && tmpSinkHelper.m_OnSTINewsUpdateDelegate.Equals(e)) == true) 
-                                    && (m_ConnectionPoint != null))) {
+                    int index, count = m_aEventSinkHelpers.Count;
+                    for (index = 0; index < count; index++) {
+                        tmpSinkHelper = (_ISTIQuoteEvents_SinkHelper)m_aEventSinkHelpers[index];
+                        if (tmpSinkHelper.m_OnSTINewsUpdateDelegate != null
+                                    && tmpSinkHelper.m_OnSTINewsUpdateDelegate.Equals(handler)
+                                    && m_ConnectionPoint != null) {
                             m_aEventSinkHelpers.RemoveAt(index);
                             m_ConnectionPoint.Unadvise(tmpSinkHelper.m_dwCookie);
-                            if ((fcount > 1)) {
+                            if (count > 1) {
                                 break;
                             }
-                            Marshal.ReleaseComObject((object)m_ConnectionPoint);
+                            Marshal.ReleaseComObject(m_ConnectionPoint);
                             m_ConnectionPoint = null;
                             m_aEventSinkHelpers = null;
                             break;
@@ -424,19 +408,19 @@ namespace BraveNex {
         /// Subscribes a handler for the XML form of quote updates. It is a separate subscription
         /// from add_OnSTIQuoteUpdate, with its own cookie.
         /// </summary>
-        public void add_OnSTIQuoteUpdateXML(_ISTIQuoteEvents_OnSTIQuoteUpdateXMLEventHandler e) {
+        public void add_OnSTIQuoteUpdateXML(_ISTIQuoteEvents_OnSTIQuoteUpdateXMLEventHandler handler) {
             try {
                 Monitor.Enter(this);
                 int cookie;
                 _ISTIQuoteEvents_SinkHelper tmpSinkHelper;
-                if ((m_ConnectionPoint == null)) {
+                if (m_ConnectionPoint == null) {
                     this.Init();
                 }
                 tmpSinkHelper = new _ISTIQuoteEvents_SinkHelper();
                 cookie = 0;
                 m_ConnectionPoint.Advise(tmpSinkHelper, out cookie);
                 tmpSinkHelper.m_dwCookie = cookie;
-                tmpSinkHelper.m_OnSTIQuoteUpdateXMLDelegate = e;
+                tmpSinkHelper.m_OnSTIQuoteUpdateXMLDelegate = handler;
                 m_aEventSinkHelpers.Add(tmpSinkHelper);
             }
             finally {
@@ -448,23 +432,23 @@ namespace BraveNex {
         /// Removes one XML quote-update subscription. The plain quote-update helpers are not
         /// touched.
         /// </summary>
-        public void remove_OnSTIQuoteUpdateXML(_ISTIQuoteEvents_OnSTIQuoteUpdateXMLEventHandler e) {
+        public void remove_OnSTIQuoteUpdateXML(_ISTIQuoteEvents_OnSTIQuoteUpdateXMLEventHandler handler) {
             try {
                 Monitor.Enter(this);
-                if ((m_aEventSinkHelpers != null)) {
+                if (m_aEventSinkHelpers != null) {
                     _ISTIQuoteEvents_SinkHelper tmpSinkHelper;
-                    int index, fcount = m_aEventSinkHelpers.Count;
-                    for (index = 0; (index < fcount); index = (index + 1)) {
-                        tmpSinkHelper = ((_ISTIQuoteEvents_SinkHelper)(m_aEventSinkHelpers[index]));
-                        if (((((tmpSinkHelper.m_OnSTIQuoteUpdateXMLDelegate != null) 
-                                    && tmpSinkHelper.m_OnSTIQuoteUpdateXMLDelegate.Equals(e)) == true) 
-                                    && (m_ConnectionPoint != null))) {
+                    int index, count = m_aEventSinkHelpers.Count;
+                    for (index = 0; index < count; index++) {
+                        tmpSinkHelper = (_ISTIQuoteEvents_SinkHelper)m_aEventSinkHelpers[index];
+                        if (tmpSinkHelper.m_OnSTIQuoteUpdateXMLDelegate != null
+                                    && tmpSinkHelper.m_OnSTIQuoteUpdateXMLDelegate.Equals(handler)
+                                    && m_ConnectionPoint != null) {
                             m_aEventSinkHelpers.RemoveAt(index);
                             m_ConnectionPoint.Unadvise(tmpSinkHelper.m_dwCookie);
-                            if ((fcount > 1)) {
+                            if (count > 1) {
                                 break;
                             }
-                            Marshal.ReleaseComObject((object)m_ConnectionPoint);
+                            Marshal.ReleaseComObject(m_ConnectionPoint);
                             m_ConnectionPoint = null;
                             m_aEventSinkHelpers = null;
                             break;
@@ -480,19 +464,19 @@ namespace BraveNex {
         /// <summary>
         /// Subscribes a handler for the XML form of quote snapshots.
         /// </summary>
-        public void add_OnSTIQuoteSnapXML(_ISTIQuoteEvents_OnSTIQuoteSnapXMLEventHandler e) {
+        public void add_OnSTIQuoteSnapXML(_ISTIQuoteEvents_OnSTIQuoteSnapXMLEventHandler handler) {
             try {
                 Monitor.Enter(this);
                 int cookie;
                 _ISTIQuoteEvents_SinkHelper tmpSinkHelper;
-                if ((m_ConnectionPoint == null)) {
+                if (m_ConnectionPoint == null) {
                     this.Init();
                 }
                 tmpSinkHelper = new _ISTIQuoteEvents_SinkHelper();
                 cookie = 0;
                 m_ConnectionPoint.Advise(tmpSinkHelper, out cookie);
                 tmpSinkHelper.m_dwCookie = cookie;
-                tmpSinkHelper.m_OnSTIQuoteSnapXMLDelegate = e;
+                tmpSinkHelper.m_OnSTIQuoteSnapXMLDelegate = handler;
                 m_aEventSinkHelpers.Add(tmpSinkHelper);
             }
             finally {
@@ -503,23 +487,23 @@ namespace BraveNex {
         /// <summary>
         /// Removes one XML quote-snapshot subscription, matched by delegate equality.
         /// </summary>
-        public void remove_OnSTIQuoteSnapXML(_ISTIQuoteEvents_OnSTIQuoteSnapXMLEventHandler e) {
+        public void remove_OnSTIQuoteSnapXML(_ISTIQuoteEvents_OnSTIQuoteSnapXMLEventHandler handler) {
             try {
                 Monitor.Enter(this);
-                if ((m_aEventSinkHelpers != null)) {
+                if (m_aEventSinkHelpers != null) {
                     _ISTIQuoteEvents_SinkHelper tmpSinkHelper;
-                    int index, fcount = m_aEventSinkHelpers.Count;
-                    for (index = 0; (index < fcount); index = (index + 1)) {
-                        tmpSinkHelper = ((_ISTIQuoteEvents_SinkHelper)(m_aEventSinkHelpers[index]));
-                        if (((((tmpSinkHelper.m_OnSTIQuoteSnapXMLDelegate != null) 
-                                    && tmpSinkHelper.m_OnSTIQuoteSnapXMLDelegate.Equals(e)) == true) 
-                                    && (m_ConnectionPoint != null))) {
+                    int index, count = m_aEventSinkHelpers.Count;
+                    for (index = 0; index < count; index++) {
+                        tmpSinkHelper = (_ISTIQuoteEvents_SinkHelper)m_aEventSinkHelpers[index];
+                        if (tmpSinkHelper.m_OnSTIQuoteSnapXMLDelegate != null
+                                    && tmpSinkHelper.m_OnSTIQuoteSnapXMLDelegate.Equals(handler)
+                                    && m_ConnectionPoint != null) {
                             m_aEventSinkHelpers.RemoveAt(index);
                             m_ConnectionPoint.Unadvise(tmpSinkHelper.m_dwCookie);
-                            if ((fcount > 1)) {
+                            if (count > 1) {
                                 break;
                             }
-                            Marshal.ReleaseComObject((object)m_ConnectionPoint);
+                            Marshal.ReleaseComObject(m_ConnectionPoint);
                             m_ConnectionPoint = null;
                             m_aEventSinkHelpers = null;
                             break;
@@ -535,19 +519,19 @@ namespace BraveNex {
         /// <summary>
         /// Subscribes a handler for the XML form of quote requests.
         /// </summary>
-        public void add_OnSTIQuoteRqstXML(_ISTIQuoteEvents_OnSTIQuoteRqstXMLEventHandler e) {
+        public void add_OnSTIQuoteRqstXML(_ISTIQuoteEvents_OnSTIQuoteRqstXMLEventHandler handler) {
             try {
                 Monitor.Enter(this);
                 int cookie;
                 _ISTIQuoteEvents_SinkHelper tmpSinkHelper;
-                if ((m_ConnectionPoint == null)) {
+                if (m_ConnectionPoint == null) {
                     this.Init();
                 }
                 tmpSinkHelper = new _ISTIQuoteEvents_SinkHelper();
                 cookie = 0;
                 m_ConnectionPoint.Advise(tmpSinkHelper, out cookie);
                 tmpSinkHelper.m_dwCookie = cookie;
-                tmpSinkHelper.m_OnSTIQuoteRqstXMLDelegate = e;
+                tmpSinkHelper.m_OnSTIQuoteRqstXMLDelegate = handler;
                 m_aEventSinkHelpers.Add(tmpSinkHelper);
             }
             finally {
@@ -558,23 +542,23 @@ namespace BraveNex {
         /// <summary>
         /// Removes one XML quote-request subscription, matched by delegate equality.
         /// </summary>
-        public void remove_OnSTIQuoteRqstXML(_ISTIQuoteEvents_OnSTIQuoteRqstXMLEventHandler e) {
+        public void remove_OnSTIQuoteRqstXML(_ISTIQuoteEvents_OnSTIQuoteRqstXMLEventHandler handler) {
             try {
                 Monitor.Enter(this);
-                if ((m_aEventSinkHelpers != null)) {
+                if (m_aEventSinkHelpers != null) {
                     _ISTIQuoteEvents_SinkHelper tmpSinkHelper;
-                    int index, fcount = m_aEventSinkHelpers.Count;
-                    for (index = 0; (index < fcount); index = (index + 1)) {
-                        tmpSinkHelper = ((_ISTIQuoteEvents_SinkHelper)(m_aEventSinkHelpers[index]));
-                        if (((((tmpSinkHelper.m_OnSTIQuoteRqstXMLDelegate != null) 
-                                    && tmpSinkHelper.m_OnSTIQuoteRqstXMLDelegate.Equals(e)) == true) 
-                                    && (m_ConnectionPoint != null))) {
+                    int index, count = m_aEventSinkHelpers.Count;
+                    for (index = 0; index < count; index++) {
+                        tmpSinkHelper = (_ISTIQuoteEvents_SinkHelper)m_aEventSinkHelpers[index];
+                        if (tmpSinkHelper.m_OnSTIQuoteRqstXMLDelegate != null
+                                    && tmpSinkHelper.m_OnSTIQuoteRqstXMLDelegate.Equals(handler)
+                                    && m_ConnectionPoint != null) {
                             m_aEventSinkHelpers.RemoveAt(index);
                             m_ConnectionPoint.Unadvise(tmpSinkHelper.m_dwCookie);
-                            if ((fcount > 1)) {
+                            if (count > 1) {
                                 break;
                             }
-                            Marshal.ReleaseComObject((object)m_ConnectionPoint);
+                            Marshal.ReleaseComObject(m_ConnectionPoint);
                             m_ConnectionPoint = null;
                             m_aEventSinkHelpers = null;
                             break;
@@ -590,19 +574,19 @@ namespace BraveNex {
         /// <summary>
         /// Subscribes a handler for the XML form of greeks updates.
         /// </summary>
-        public void add_OnSTIGreeksUpdateXML(_ISTIQuoteEvents_OnSTIGreeksUpdateXMLEventHandler e) {
+        public void add_OnSTIGreeksUpdateXML(_ISTIQuoteEvents_OnSTIGreeksUpdateXMLEventHandler handler) {
             try {
                 Monitor.Enter(this);
                 int cookie;
                 _ISTIQuoteEvents_SinkHelper tmpSinkHelper;
-                if ((m_ConnectionPoint == null)) {
+                if (m_ConnectionPoint == null) {
                     this.Init();
                 }
                 tmpSinkHelper = new _ISTIQuoteEvents_SinkHelper();
                 cookie = 0;
                 m_ConnectionPoint.Advise(tmpSinkHelper, out cookie);
                 tmpSinkHelper.m_dwCookie = cookie;
-                tmpSinkHelper.m_OnSTIGreeksUpdateXMLDelegate = e;
+                tmpSinkHelper.m_OnSTIGreeksUpdateXMLDelegate = handler;
                 m_aEventSinkHelpers.Add(tmpSinkHelper);
             }
             finally {
@@ -613,23 +597,23 @@ namespace BraveNex {
         /// <summary>
         /// Removes one XML greeks subscription, matched by delegate equality.
         /// </summary>
-        public void remove_OnSTIGreeksUpdateXML(_ISTIQuoteEvents_OnSTIGreeksUpdateXMLEventHandler e) {
+        public void remove_OnSTIGreeksUpdateXML(_ISTIQuoteEvents_OnSTIGreeksUpdateXMLEventHandler handler) {
             try {
                 Monitor.Enter(this);
-                if ((m_aEventSinkHelpers != null)) {
+                if (m_aEventSinkHelpers != null) {
                     _ISTIQuoteEvents_SinkHelper tmpSinkHelper;
-                    int index, fcount = m_aEventSinkHelpers.Count;
-                    for (index = 0; (index < fcount); index = (index + 1)) {
-                        tmpSinkHelper = ((_ISTIQuoteEvents_SinkHelper)(m_aEventSinkHelpers[index]));
-                        if (((((tmpSinkHelper.m_OnSTIGreeksUpdateXMLDelegate != null) 
-                                    && tmpSinkHelper.m_OnSTIGreeksUpdateXMLDelegate.Equals(e)) == true) 
-                                    && (m_ConnectionPoint != null))) {
+                    int index, count = m_aEventSinkHelpers.Count;
+                    for (index = 0; index < count; index++) {
+                        tmpSinkHelper = (_ISTIQuoteEvents_SinkHelper)m_aEventSinkHelpers[index];
+                        if (tmpSinkHelper.m_OnSTIGreeksUpdateXMLDelegate != null
+                                    && tmpSinkHelper.m_OnSTIGreeksUpdateXMLDelegate.Equals(handler)
+                                    && m_ConnectionPoint != null) {
                             m_aEventSinkHelpers.RemoveAt(index);
                             m_ConnectionPoint.Unadvise(tmpSinkHelper.m_dwCookie);
-                            if ((fcount > 1)) {
+                            if (count > 1) {
                                 break;
                             }
-                            Marshal.ReleaseComObject((object)m_ConnectionPoint);
+                            Marshal.ReleaseComObject(m_ConnectionPoint);
                             m_ConnectionPoint = null;
                             m_aEventSinkHelpers = null;
                             break;
@@ -645,19 +629,19 @@ namespace BraveNex {
         /// <summary>
         /// Subscribes a handler for the XML form of news updates.
         /// </summary>
-        public void add_OnSTINewsUpdateXML(_ISTIQuoteEvents_OnSTINewsUpdateXMLEventHandler e) {
+        public void add_OnSTINewsUpdateXML(_ISTIQuoteEvents_OnSTINewsUpdateXMLEventHandler handler) {
             try {
                 Monitor.Enter(this);
                 int cookie;
                 _ISTIQuoteEvents_SinkHelper tmpSinkHelper;
-                if ((m_ConnectionPoint == null)) {
+                if (m_ConnectionPoint == null) {
                     this.Init();
                 }
                 tmpSinkHelper = new _ISTIQuoteEvents_SinkHelper();
                 cookie = 0;
                 m_ConnectionPoint.Advise(tmpSinkHelper, out cookie);
                 tmpSinkHelper.m_dwCookie = cookie;
-                tmpSinkHelper.m_OnSTINewsUpdateXMLDelegate = e;
+                tmpSinkHelper.m_OnSTINewsUpdateXMLDelegate = handler;
                 m_aEventSinkHelpers.Add(tmpSinkHelper);
             }
             finally {
@@ -668,23 +652,23 @@ namespace BraveNex {
         /// <summary>
         /// Removes one XML news subscription, matched by delegate equality.
         /// </summary>
-        public void remove_OnSTINewsUpdateXML(_ISTIQuoteEvents_OnSTINewsUpdateXMLEventHandler e) {
+        public void remove_OnSTINewsUpdateXML(_ISTIQuoteEvents_OnSTINewsUpdateXMLEventHandler handler) {
             try {
                 Monitor.Enter(this);
-                if ((m_aEventSinkHelpers != null)) {
+                if (m_aEventSinkHelpers != null) {
                     _ISTIQuoteEvents_SinkHelper tmpSinkHelper;
-                    int index, fcount = m_aEventSinkHelpers.Count;
-                    for (index = 0; (index < fcount); index = (index + 1)) {
-                        tmpSinkHelper = ((_ISTIQuoteEvents_SinkHelper)(m_aEventSinkHelpers[index]));
-                        if (((((tmpSinkHelper.m_OnSTINewsUpdateXMLDelegate != null) 
-                                    && tmpSinkHelper.m_OnSTINewsUpdateXMLDelegate.Equals(e)) == true) 
-                                    && (m_ConnectionPoint != null))) {
+                    int index, count = m_aEventSinkHelpers.Count;
+                    for (index = 0; index < count; index++) {
+                        tmpSinkHelper = (_ISTIQuoteEvents_SinkHelper)m_aEventSinkHelpers[index];
+                        if (tmpSinkHelper.m_OnSTINewsUpdateXMLDelegate != null
+                                    && tmpSinkHelper.m_OnSTINewsUpdateXMLDelegate.Equals(handler)
+                                    && m_ConnectionPoint != null) {
                             m_aEventSinkHelpers.RemoveAt(index);
                             m_ConnectionPoint.Unadvise(tmpSinkHelper.m_dwCookie);
-                            if ((fcount > 1)) {
+                            if (count > 1) {
                                 break;
                             }
-                            Marshal.ReleaseComObject((object)m_ConnectionPoint);
+                            Marshal.ReleaseComObject(m_ConnectionPoint);
                             m_ConnectionPoint = null;
                             m_aEventSinkHelpers = null;
                             break;
@@ -700,19 +684,19 @@ namespace BraveNex {
         /// <summary>
         /// Subscribes a handler for level-2 depth updates.
         /// </summary>
-        public void add_OnSTIL2Update(_ISTIQuoteEvents_OnSTIL2UpdateEventHandler e) {
+        public void add_OnSTIL2Update(_ISTIQuoteEvents_OnSTIL2UpdateEventHandler handler) {
             try {
                 Monitor.Enter(this);
                 int cookie;
                 _ISTIQuoteEvents_SinkHelper tmpSinkHelper;
-                if ((m_ConnectionPoint == null)) {
+                if (m_ConnectionPoint == null) {
                     this.Init();
                 }
                 tmpSinkHelper = new _ISTIQuoteEvents_SinkHelper();
                 cookie = 0;
                 m_ConnectionPoint.Advise(tmpSinkHelper, out cookie);
                 tmpSinkHelper.m_dwCookie = cookie;
-                tmpSinkHelper.m_OnSTIL2UpdateDelegate = e;
+                tmpSinkHelper.m_OnSTIL2UpdateDelegate = handler;
                 m_aEventSinkHelpers.Add(tmpSinkHelper);
             }
             finally {
@@ -723,23 +707,23 @@ namespace BraveNex {
         /// <summary>
         /// Removes one level-2 update subscription, matched by delegate equality.
         /// </summary>
-        public void remove_OnSTIL2Update(_ISTIQuoteEvents_OnSTIL2UpdateEventHandler e) {
+        public void remove_OnSTIL2Update(_ISTIQuoteEvents_OnSTIL2UpdateEventHandler handler) {
             try {
                 Monitor.Enter(this);
-                if ((m_aEventSinkHelpers != null)) {
+                if (m_aEventSinkHelpers != null) {
                     _ISTIQuoteEvents_SinkHelper tmpSinkHelper;
-                    int index, fcount = m_aEventSinkHelpers.Count;
-                    for (index = 0; (index < fcount); index = (index + 1)) {
-                        tmpSinkHelper = ((_ISTIQuoteEvents_SinkHelper)(m_aEventSinkHelpers[index]));
-                        if (((((tmpSinkHelper.m_OnSTIL2UpdateDelegate != null) 
-                                    && tmpSinkHelper.m_OnSTIL2UpdateDelegate.Equals(e)) == true) 
-                                    && (m_ConnectionPoint != null))) {
+                    int index, count = m_aEventSinkHelpers.Count;
+                    for (index = 0; index < count; index++) {
+                        tmpSinkHelper = (_ISTIQuoteEvents_SinkHelper)m_aEventSinkHelpers[index];
+                        if (tmpSinkHelper.m_OnSTIL2UpdateDelegate != null
+                                    && tmpSinkHelper.m_OnSTIL2UpdateDelegate.Equals(handler)
+                                    && m_ConnectionPoint != null) {
                             m_aEventSinkHelpers.RemoveAt(index);
                             m_ConnectionPoint.Unadvise(tmpSinkHelper.m_dwCookie);
-                            if ((fcount > 1)) {
+                            if (count > 1) {
                                 break;
                             }
-                            Marshal.ReleaseComObject((object)m_ConnectionPoint);
+                            Marshal.ReleaseComObject(m_ConnectionPoint);
                             m_ConnectionPoint = null;
                             m_aEventSinkHelpers = null;
                             break;
@@ -755,19 +739,19 @@ namespace BraveNex {
         /// <summary>
         /// Subscribes a handler for the XML form of level-2 updates.
         /// </summary>
-        public void add_OnSTIL2UpdateXML(_ISTIQuoteEvents_OnSTIL2UpdateXMLEventHandler e) {
+        public void add_OnSTIL2UpdateXML(_ISTIQuoteEvents_OnSTIL2UpdateXMLEventHandler handler) {
             try {
                 Monitor.Enter(this);
                 int cookie;
                 _ISTIQuoteEvents_SinkHelper tmpSinkHelper;
-                if ((m_ConnectionPoint == null)) {
+                if (m_ConnectionPoint == null) {
                     this.Init();
                 }
                 tmpSinkHelper = new _ISTIQuoteEvents_SinkHelper();
                 cookie = 0;
                 m_ConnectionPoint.Advise(tmpSinkHelper, out cookie);
                 tmpSinkHelper.m_dwCookie = cookie;
-                tmpSinkHelper.m_OnSTIL2UpdateXMLDelegate = e;
+                tmpSinkHelper.m_OnSTIL2UpdateXMLDelegate = handler;
                 m_aEventSinkHelpers.Add(tmpSinkHelper);
             }
             finally {
@@ -778,23 +762,23 @@ namespace BraveNex {
         /// <summary>
         /// Removes one XML level-2 update subscription, matched by delegate equality.
         /// </summary>
-        public void remove_OnSTIL2UpdateXML(_ISTIQuoteEvents_OnSTIL2UpdateXMLEventHandler e) {
+        public void remove_OnSTIL2UpdateXML(_ISTIQuoteEvents_OnSTIL2UpdateXMLEventHandler handler) {
             try {
                 Monitor.Enter(this);
-                if ((m_aEventSinkHelpers != null)) {
+                if (m_aEventSinkHelpers != null) {
                     _ISTIQuoteEvents_SinkHelper tmpSinkHelper;
-                    int index, fcount = m_aEventSinkHelpers.Count;
-                    for (index = 0; (index < fcount); index = (index + 1)) {
-                        tmpSinkHelper = ((_ISTIQuoteEvents_SinkHelper)(m_aEventSinkHelpers[index]));
-                        if (((((tmpSinkHelper.m_OnSTIL2UpdateXMLDelegate != null) 
-                                    && tmpSinkHelper.m_OnSTIL2UpdateXMLDelegate.Equals(e)) == true) 
-                                    && (m_ConnectionPoint != null))) {
+                    int index, count = m_aEventSinkHelpers.Count;
+                    for (index = 0; index < count; index++) {
+                        tmpSinkHelper = (_ISTIQuoteEvents_SinkHelper)m_aEventSinkHelpers[index];
+                        if (tmpSinkHelper.m_OnSTIL2UpdateXMLDelegate != null
+                                    && tmpSinkHelper.m_OnSTIL2UpdateXMLDelegate.Equals(handler)
+                                    && m_ConnectionPoint != null) {
                             m_aEventSinkHelpers.RemoveAt(index);
                             m_ConnectionPoint.Unadvise(tmpSinkHelper.m_dwCookie);
-                            if ((fcount > 1)) {
+                            if (count > 1) {
                                 break;
                             }
-                            Marshal.ReleaseComObject((object)m_ConnectionPoint);
+                            Marshal.ReleaseComObject(m_ConnectionPoint);
                             m_ConnectionPoint = null;
                             m_aEventSinkHelpers = null;
                             break;
@@ -810,19 +794,19 @@ namespace BraveNex {
         /// <summary>
         /// Subscribes a handler for OnSTIL2Reply events.
         /// </summary>
-        public void add_OnSTIL2Reply(_ISTIQuoteEvents_OnSTIL2ReplyEventHandler e) {
+        public void add_OnSTIL2Reply(_ISTIQuoteEvents_OnSTIL2ReplyEventHandler handler) {
             try {
                 Monitor.Enter(this);
                 int cookie;
                 _ISTIQuoteEvents_SinkHelper tmpSinkHelper;
-                if ((m_ConnectionPoint == null)) {
+                if (m_ConnectionPoint == null) {
                     this.Init();
                 }
                 tmpSinkHelper = new _ISTIQuoteEvents_SinkHelper();
                 cookie = 0;
                 m_ConnectionPoint.Advise(tmpSinkHelper, out cookie);
                 tmpSinkHelper.m_dwCookie = cookie;
-                tmpSinkHelper.m_OnSTIL2ReplyDelegate = e;
+                tmpSinkHelper.m_OnSTIL2ReplyDelegate = handler;
                 m_aEventSinkHelpers.Add(tmpSinkHelper);
             }
             finally {
@@ -833,23 +817,23 @@ namespace BraveNex {
         /// <summary>
         /// Removes one OnSTIL2Reply subscription, matched by delegate equality.
         /// </summary>
-        public void remove_OnSTIL2Reply(_ISTIQuoteEvents_OnSTIL2ReplyEventHandler e) {
+        public void remove_OnSTIL2Reply(_ISTIQuoteEvents_OnSTIL2ReplyEventHandler handler) {
             try {
                 Monitor.Enter(this);
-                if ((m_aEventSinkHelpers != null)) {
+                if (m_aEventSinkHelpers != null) {
                     _ISTIQuoteEvents_SinkHelper tmpSinkHelper;
-                    int index, fcount = m_aEventSinkHelpers.Count;
-                    for (index = 0; (index < fcount); index = (index + 1)) {
-                        tmpSinkHelper = ((_ISTIQuoteEvents_SinkHelper)(m_aEventSinkHelpers[index]));
-                        if (((((tmpSinkHelper.m_OnSTIL2ReplyDelegate != null) 
-                                    && tmpSinkHelper.m_OnSTIL2ReplyDelegate.Equals(e)) == true) 
-                                    && (m_ConnectionPoint != null))) {
+                    int index, count = m_aEventSinkHelpers.Count;
+                    for (index = 0; index < count; index++) {
+                        tmpSinkHelper = (_ISTIQuoteEvents_SinkHelper)m_aEventSinkHelpers[index];
+                        if (tmpSinkHelper.m_OnSTIL2ReplyDelegate != null
+                                    && tmpSinkHelper.m_OnSTIL2ReplyDelegate.Equals(handler)
+                                    && m_ConnectionPoint != null) {
                             m_aEventSinkHelpers.RemoveAt(index);
                             m_ConnectionPoint.Unadvise(tmpSinkHelper.m_dwCookie);
-                            if ((fcount > 1)) {
+                            if (count > 1) {
                                 break;
                             }
-                            Marshal.ReleaseComObject((object)m_ConnectionPoint);
+                            Marshal.ReleaseComObject(m_ConnectionPoint);
                             m_ConnectionPoint = null;
                             m_aEventSinkHelpers = null;
                             break;
@@ -865,19 +849,19 @@ namespace BraveNex {
         /// <summary>
         /// Subscribes a handler for the XML form of OnSTIL2Reply events.
         /// </summary>
-        public void add_OnSTIL2ReplyXML(_ISTIQuoteEvents_OnSTIL2ReplyXMLEventHandler e) {
+        public void add_OnSTIL2ReplyXML(_ISTIQuoteEvents_OnSTIL2ReplyXMLEventHandler handler) {
             try {
                 Monitor.Enter(this);
                 int cookie;
                 _ISTIQuoteEvents_SinkHelper tmpSinkHelper;
-                if ((m_ConnectionPoint == null)) {
+                if (m_ConnectionPoint == null) {
                     this.Init();
                 }
                 tmpSinkHelper = new _ISTIQuoteEvents_SinkHelper();
                 cookie = 0;
                 m_ConnectionPoint.Advise(tmpSinkHelper, out cookie);
                 tmpSinkHelper.m_dwCookie = cookie;
-                tmpSinkHelper.m_OnSTIL2ReplyXMLDelegate = e;
+                tmpSinkHelper.m_OnSTIL2ReplyXMLDelegate = handler;
                 m_aEventSinkHelpers.Add(tmpSinkHelper);
             }
             finally {
@@ -888,23 +872,23 @@ namespace BraveNex {
         /// <summary>
         /// Removes one OnSTIL2ReplyXML subscription, matched by delegate equality.
         /// </summary>
-        public void remove_OnSTIL2ReplyXML(_ISTIQuoteEvents_OnSTIL2ReplyXMLEventHandler e) {
+        public void remove_OnSTIL2ReplyXML(_ISTIQuoteEvents_OnSTIL2ReplyXMLEventHandler handler) {
             try {
                 Monitor.Enter(this);
-                if ((m_aEventSinkHelpers != null)) {
+                if (m_aEventSinkHelpers != null) {
                     _ISTIQuoteEvents_SinkHelper tmpSinkHelper;
-                    int index, fcount = m_aEventSinkHelpers.Count;
-                    for (index = 0; (index < fcount); index = (index + 1)) {
-                        tmpSinkHelper = ((_ISTIQuoteEvents_SinkHelper)(m_aEventSinkHelpers[index]));
-                        if (((((tmpSinkHelper.m_OnSTIL2ReplyXMLDelegate != null) 
-                                    && tmpSinkHelper.m_OnSTIL2ReplyXMLDelegate.Equals(e)) == true) 
-                                    && (m_ConnectionPoint != null))) {
+                    int index, count = m_aEventSinkHelpers.Count;
+                    for (index = 0; index < count; index++) {
+                        tmpSinkHelper = (_ISTIQuoteEvents_SinkHelper)m_aEventSinkHelpers[index];
+                        if (tmpSinkHelper.m_OnSTIL2ReplyXMLDelegate != null
+                                    && tmpSinkHelper.m_OnSTIL2ReplyXMLDelegate.Equals(handler)
+                                    && m_ConnectionPoint != null) {
                             m_aEventSinkHelpers.RemoveAt(index);
                             m_ConnectionPoint.Unadvise(tmpSinkHelper.m_dwCookie);
-                            if ((fcount > 1)) {
+                            if (count > 1) {
                                 break;
                             }
-                            Marshal.ReleaseComObject((object)m_ConnectionPoint);
+                            Marshal.ReleaseComObject(m_ConnectionPoint);
                             m_ConnectionPoint = null;
                             m_aEventSinkHelpers = null;
                             break;
@@ -920,19 +904,19 @@ namespace BraveNex {
         /// <summary>
         /// Subscribes a handler for scanner results.
         /// </summary>
-        public void add_OnSTIScannerUpdate(_ISTIQuoteEvents_OnSTIScannerUpdateEventHandler e) {
+        public void add_OnSTIScannerUpdate(_ISTIQuoteEvents_OnSTIScannerUpdateEventHandler handler) {
             try {
                 Monitor.Enter(this);
                 int cookie;
                 _ISTIQuoteEvents_SinkHelper tmpSinkHelper;
-                if ((m_ConnectionPoint == null)) {
+                if (m_ConnectionPoint == null) {
                     this.Init();
                 }
                 tmpSinkHelper = new _ISTIQuoteEvents_SinkHelper();
                 cookie = 0;
                 m_ConnectionPoint.Advise(tmpSinkHelper, out cookie);
                 tmpSinkHelper.m_dwCookie = cookie;
-                tmpSinkHelper.m_OnSTIScannerUpdateDelegate = e;
+                tmpSinkHelper.m_OnSTIScannerUpdateDelegate = handler;
                 m_aEventSinkHelpers.Add(tmpSinkHelper);
             }
             finally {
@@ -943,23 +927,23 @@ namespace BraveNex {
         /// <summary>
         /// Removes one scanner subscription, matched by delegate equality.
         /// </summary>
-        public void remove_OnSTIScannerUpdate(_ISTIQuoteEvents_OnSTIScannerUpdateEventHandler e) {
+        public void remove_OnSTIScannerUpdate(_ISTIQuoteEvents_OnSTIScannerUpdateEventHandler handler) {
             try {
                 Monitor.Enter(this);
-                if ((m_aEventSinkHelpers != null)) {
+                if (m_aEventSinkHelpers != null) {
                     _ISTIQuoteEvents_SinkHelper tmpSinkHelper;
-                    int index, fcount = m_aEventSinkHelpers.Count;
-                    for (index = 0; (index < fcount); index = (index + 1)) {
-                        tmpSinkHelper = ((_ISTIQuoteEvents_SinkHelper)(m_aEventSinkHelpers[index]));
-                        if (((((tmpSinkHelper.m_OnSTIScannerUpdateDelegate != null) 
-                                    && tmpSinkHelper.m_OnSTIScannerUpdateDelegate.Equals(e)) == true) 
-                                    && (m_ConnectionPoint != null))) {
+                    int index, count = m_aEventSinkHelpers.Count;
+                    for (index = 0; index < count; index++) {
+                        tmpSinkHelper = (_ISTIQuoteEvents_SinkHelper)m_aEventSinkHelpers[index];
+                        if (tmpSinkHelper.m_OnSTIScannerUpdateDelegate != null
+                                    && tmpSinkHelper.m_OnSTIScannerUpdateDelegate.Equals(handler)
+                                    && m_ConnectionPoint != null) {
                             m_aEventSinkHelpers.RemoveAt(index);
                             m_ConnectionPoint.Unadvise(tmpSinkHelper.m_dwCookie);
-                            if ((fcount > 1)) {
+                            if (count > 1) {
                                 break;
                             }
-                            Marshal.ReleaseComObject((object)m_ConnectionPoint);
+                            Marshal.ReleaseComObject(m_ConnectionPoint);
                             m_ConnectionPoint = null;
                             m_aEventSinkHelpers = null;
                             break;
@@ -975,19 +959,19 @@ namespace BraveNex {
         /// <summary>
         /// Subscribes a handler for the XML form of scanner results.
         /// </summary>
-        public void add_OnSTIScannerUpdateXML(_ISTIQuoteEvents_OnSTIScannerUpdateXMLEventHandler e) {
+        public void add_OnSTIScannerUpdateXML(_ISTIQuoteEvents_OnSTIScannerUpdateXMLEventHandler handler) {
             try {
                 Monitor.Enter(this);
                 int cookie;
                 _ISTIQuoteEvents_SinkHelper tmpSinkHelper;
-                if ((m_ConnectionPoint == null)) {
+                if (m_ConnectionPoint == null) {
                     this.Init();
                 }
                 tmpSinkHelper = new _ISTIQuoteEvents_SinkHelper();
                 cookie = 0;
                 m_ConnectionPoint.Advise(tmpSinkHelper, out cookie);
                 tmpSinkHelper.m_dwCookie = cookie;
-                tmpSinkHelper.m_OnSTIScannerUpdateXMLDelegate = e;
+                tmpSinkHelper.m_OnSTIScannerUpdateXMLDelegate = handler;
                 m_aEventSinkHelpers.Add(tmpSinkHelper);
             }
             finally {
@@ -998,23 +982,23 @@ namespace BraveNex {
         /// <summary>
         /// Removes one XML scanner subscription, matched by delegate equality.
         /// </summary>
-        public void remove_OnSTIScannerUpdateXML(_ISTIQuoteEvents_OnSTIScannerUpdateXMLEventHandler e) {
+        public void remove_OnSTIScannerUpdateXML(_ISTIQuoteEvents_OnSTIScannerUpdateXMLEventHandler handler) {
             try {
                 Monitor.Enter(this);
-                if ((m_aEventSinkHelpers != null)) {
+                if (m_aEventSinkHelpers != null) {
                     _ISTIQuoteEvents_SinkHelper tmpSinkHelper;
-                    int index, fcount = m_aEventSinkHelpers.Count;
-                    for (index = 0; (index < fcount); index = (index + 1)) {
-                        tmpSinkHelper = ((_ISTIQuoteEvents_SinkHelper)(m_aEventSinkHelpers[index]));
-                        if (((((tmpSinkHelper.m_OnSTIScannerUpdateXMLDelegate != null) 
-                                    && tmpSinkHelper.m_OnSTIScannerUpdateXMLDelegate.Equals(e)) == true) 
-                                    && (m_ConnectionPoint != null))) {
+                    int index, count = m_aEventSinkHelpers.Count;
+                    for (index = 0; index < count; index++) {
+                        tmpSinkHelper = (_ISTIQuoteEvents_SinkHelper)m_aEventSinkHelpers[index];
+                        if (tmpSinkHelper.m_OnSTIScannerUpdateXMLDelegate != null
+                                    && tmpSinkHelper.m_OnSTIScannerUpdateXMLDelegate.Equals(handler)
+                                    && m_ConnectionPoint != null) {
                             m_aEventSinkHelpers.RemoveAt(index);
                             m_ConnectionPoint.Unadvise(tmpSinkHelper.m_dwCookie);
-                            if ((fcount > 1)) {
+                            if (count > 1) {
                                 break;
                             }
-                            Marshal.ReleaseComObject((object)m_ConnectionPoint);
+                            Marshal.ReleaseComObject(m_ConnectionPoint);
                             m_ConnectionPoint = null;
                             m_aEventSinkHelpers = null;
                             break;
@@ -1033,7 +1017,7 @@ namespace BraveNex {
         /// the first add.
         /// </summary>
         public _ISTIQuoteEvents_EventProvider(object container) {
-            m_ConnectionPointContainer = ((System.Runtime.InteropServices.ComTypes.IConnectionPointContainer)(container));
+            m_ConnectionPointContainer = (System.Runtime.InteropServices.ComTypes.IConnectionPointContainer)container;
         }
         
         /// <summary>
