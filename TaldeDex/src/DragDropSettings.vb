@@ -25,26 +25,26 @@ Public Class DragDropSettings
     ''' Called from the constructor to copy the shared drag and drop settings into the controls.
     ''' </summary>
     Public Sub InitFormComponents()
-        Dim ihaha As Integer
+        Dim i As Integer
         Dim strDragDropQuoteItemTemp As String
         Dim strDragDropQuoteValueTemp As String
         Dim strDragDropPositionItemTemp As String
         Dim strDragDropPositionValueTemp As String
 
-        For ihaha = 0 To listboxDragDropQuoteColumns.Items.Count - 1
-            strDragDropQuoteItemTemp = listboxDragDropQuoteColumns.Items(ihaha)
+        For i = 0 To listboxDragDropQuoteColumns.Items.Count - 1
+            strDragDropQuoteItemTemp = listboxDragDropQuoteColumns.Items(i)
             ' An item is checked only when its display text is found in the saved collection, so
             ' renaming a designer item loses its saved choice. Nothing is unchecked here because a
             ' new form starts with every item cleared.
             If Lookup(cDragDropQuoteColumns, strDragDropQuoteItemTemp, strDragDropQuoteValueTemp) Then
-                listboxDragDropQuoteColumns.SetItemCheckState(ihaha, CheckState.Checked)
+                listboxDragDropQuoteColumns.SetItemCheckState(i, CheckState.Checked)
             End If
         Next
 
-        For ihaha = 0 To listboxDragDropPositionColumns.Items.Count - 1
-            strDragDropPositionItemTemp = listboxDragDropPositionColumns.Items(ihaha)
+        For i = 0 To listboxDragDropPositionColumns.Items.Count - 1
+            strDragDropPositionItemTemp = listboxDragDropPositionColumns.Items(i)
             If Lookup(cDragDropPositionColumns, strDragDropPositionItemTemp, strDragDropPositionValueTemp) Then
-                listboxDragDropPositionColumns.SetItemCheckState(ihaha, CheckState.Checked)
+                listboxDragDropPositionColumns.SetItemCheckState(i, CheckState.Checked)
             End If
         Next
 
@@ -60,37 +60,37 @@ Public Class DragDropSettings
     End Sub
 
     Private Sub buttonQuoteSelectAll_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles buttonQuoteSelectAll.Click
-        Dim ihaha As Integer
+        Dim i As Integer
 
-        For ihaha = 0 To listboxDragDropQuoteColumns.Items.Count - 1
-            listboxDragDropQuoteColumns.SetItemCheckState(ihaha, CheckState.Checked)
+        For i = 0 To listboxDragDropQuoteColumns.Items.Count - 1
+            listboxDragDropQuoteColumns.SetItemCheckState(i, CheckState.Checked)
         Next
 
     End Sub
 
     Private Sub buttonQuoteClearAll_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles buttonQuoteClearAll.Click
-        Dim ihaha As Integer
+        Dim i As Integer
 
-        For ihaha = 0 To listboxDragDropQuoteColumns.Items.Count - 1
-            listboxDragDropQuoteColumns.SetItemCheckState(ihaha, CheckState.Unchecked)
+        For i = 0 To listboxDragDropQuoteColumns.Items.Count - 1
+            listboxDragDropQuoteColumns.SetItemCheckState(i, CheckState.Unchecked)
         Next
 
     End Sub
 
     Private Sub buttonPositionSelectAll_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles buttonPositionSelectAll.Click
-        Dim ihaha As Integer
+        Dim i As Integer
 
-        For ihaha = 0 To listboxDragDropPositionColumns.Items.Count - 1
-            listboxDragDropPositionColumns.SetItemCheckState(ihaha, CheckState.Checked)
+        For i = 0 To listboxDragDropPositionColumns.Items.Count - 1
+            listboxDragDropPositionColumns.SetItemCheckState(i, CheckState.Checked)
         Next
 
     End Sub
 
     Private Sub buttonPositionClearAll_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles buttonPositionClearAll.Click
-        Dim ihaha As Integer
+        Dim i As Integer
 
-        For ihaha = 0 To listboxDragDropPositionColumns.Items.Count - 1
-            listboxDragDropPositionColumns.SetItemCheckState(ihaha, CheckState.Unchecked)
+        For i = 0 To listboxDragDropPositionColumns.Items.Count - 1
+            listboxDragDropPositionColumns.SetItemCheckState(i, CheckState.Unchecked)
         Next
 
     End Sub
@@ -103,7 +103,7 @@ Public Class DragDropSettings
     End Sub
 
     Private Sub buttonOk_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles buttonOk.Click
-        Dim ihaha As Integer
+        Dim i As Integer
         Dim strTemp As String
 
         ' Both collections are rebuilt from scratch, so columns left unchecked are dropped rather
@@ -111,8 +111,8 @@ Public Class DragDropSettings
         cDragDropQuoteColumns = Nothing
         cDragDropQuoteColumns = New Collection
 
-        For ihaha = 0 To listboxDragDropQuoteColumns.CheckedItems.Count - 1
-            strTemp = listboxDragDropQuoteColumns.CheckedItems(ihaha)
+        For i = 0 To listboxDragDropQuoteColumns.CheckedItems.Count - 1
+            strTemp = listboxDragDropQuoteColumns.CheckedItems(i)
             ' The item text is both value and key, and Collection.Add throws on a duplicate key.
             ' The designer item lists hold no duplicates, so this cannot happen. CheckedItems
             ' follows list order, so the saved order matches the dialog.
@@ -122,8 +122,8 @@ Public Class DragDropSettings
         cDragDropPositionColumns = Nothing
         cDragDropPositionColumns = New Collection
 
-        For ihaha = 0 To listboxDragDropPositionColumns.CheckedItems.Count - 1
-            strTemp = listboxDragDropPositionColumns.CheckedItems(ihaha)
+        For i = 0 To listboxDragDropPositionColumns.CheckedItems.Count - 1
+            strTemp = listboxDragDropPositionColumns.CheckedItems(i)
             cDragDropPositionColumns.Add(strTemp, strTemp)
         Next
 

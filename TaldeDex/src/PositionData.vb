@@ -31,7 +31,7 @@ Public Class PositionData
     Dim m_nTicketsSld As Integer
     Dim m_nTicketsSldLong As Integer
     Dim m_nTicketsSldShort As Integer
-    Dim m_bMsgSnapShop As Boolean
+    Dim m_bMsgSnapShot As Boolean
     Dim m_bLast As Boolean
     Dim m_nQtyBot As Integer
     Dim m_nQtySld As Integer
@@ -94,7 +94,7 @@ Public Class PositionData
         ' Starts at 1 so that unrealized profit is never multiplied by zero before the first
         ' update arrives.
         m_nSharesPerContract = 1
-        m_bMsgSnapShop = False
+        m_bMsgSnapShot = False
         m_bLast = False
     End Sub
 
@@ -126,7 +126,7 @@ Public Class PositionData
         nTicketsSld = structPositionUpdate.nTicketsSld
         nTicketsSldLong = structPositionUpdate.nTicketsSldLong
         nTicketsSldShort = structPositionUpdate.nTicketsSldShort
-        bMsgSnapShop = structPositionUpdate.bMsgSnapShot
+        bMsgSnapShot = structPositionUpdate.bMsgSnapShot
         bLast = structPositionUpdate.bLast
         'Value for nquantitybot = nSharesBot
         'Value for nquantitysld = nSharesSld
@@ -217,33 +217,33 @@ Public Class PositionData
     Public Function GetBidPrice(ByVal strSymbol As String) As Double
         GetBidPrice = fClosePrice
         Dim quoteData As QuoteData
-        Dim strInstrument = "*"
+        Dim strQuoteExch = "*"
         If Me.strInstrument = "O" Then
-            strInstrument = "O"
+            strQuoteExch = "O"
         End If
-        If RtdGlobal.Lookup(RtdGlobal.cQuotes, strSymbol + "." + strInstrument, quoteData) Then
+        If RtdGlobal.Lookup(RtdGlobal.cQuotes, strSymbol + "." + strQuoteExch, quoteData) Then
             GetBidPrice = quoteData.fBidPrice
         End If
     End Function
     Public Function GetAskPrice(ByVal strSymbol As String) As Double
         GetAskPrice = fClosePrice
         Dim quoteData As QuoteData
-        Dim strInstrument = "*"
+        Dim strQuoteExch = "*"
         If Me.strInstrument = "O" Then
-            strInstrument = "O"
+            strQuoteExch = "O"
         End If
-        If RtdGlobal.Lookup(RtdGlobal.cQuotes, strSymbol + "." + strInstrument, quoteData) Then
+        If RtdGlobal.Lookup(RtdGlobal.cQuotes, strSymbol + "." + strQuoteExch, quoteData) Then
             GetAskPrice = quoteData.fAskPrice
         End If
     End Function
     Public Function GetLastPrice(ByVal strSymbol As String) As Double
         GetLastPrice = fClosePrice
         Dim quoteData As QuoteData
-        Dim strInstrument = "*"
+        Dim strQuoteExch = "*"
         If Me.strInstrument = "O" Then
-            strInstrument = "O"
+            strQuoteExch = "O"
         End If
-        If RtdGlobal.Lookup(RtdGlobal.cQuotes, strSymbol + "." + strInstrument, quoteData) Then
+        If RtdGlobal.Lookup(RtdGlobal.cQuotes, strSymbol + "." + strQuoteExch, quoteData) Then
             ' A zero last price is taken as no trade yet, and the close price is used instead,
             ' so fChange stays 0 rather than dropping to minus the close.
             If quoteData.fLastPrice = 0 Then
@@ -263,11 +263,11 @@ Public Class PositionData
             Return fClosePrice
         Else
             Dim quoteData As QuoteData
-            Dim strInstrument = "*"
+            Dim strQuoteExch = "*"
             If Me.strInstrument = "O" Then
-                strInstrument = "O"
+                strQuoteExch = "O"
             End If
-            If RtdGlobal.Lookup(RtdGlobal.cQuotes, strSymbol + "." + strInstrument, quoteData) Then
+            If RtdGlobal.Lookup(RtdGlobal.cQuotes, strSymbol + "." + strQuoteExch, quoteData) Then
                 Return quoteData.fClosePrice
             Else
                 Return fClosePrice
@@ -288,13 +288,13 @@ Public Class PositionData
             positionItem.objData = objData
             ' existingItem only serves to test whether the topic is already queued, so a topic
             ' changed several times is sent once with its latest value.
-            ' Holds mutex2 while the shared update queue is looked up and written; the same lock
-            ' is used in RefreshAllData and RefreshData.
-            RtdGlobal.mutex2.WaitOne()
+            ' Holds positionTopicsMutex while the shared update queue is looked up and written; the
+            ' same lock is used in RefreshAllData and RefreshData.
+            RtdGlobal.positionTopicsMutex.WaitOne()
             If RtdGlobal.Lookup(RtdGlobal.cPositionTopicsForUpdate, CStr(positionItem.nTopicID), existingItem) = False Then
                 RtdGlobal.cPositionTopicsForUpdate.Add(positionItem, CStr(positionItem.nTopicID))
             End If
-            RtdGlobal.mutex2.ReleaseMutex()
+            RtdGlobal.positionTopicsMutex.ReleaseMutex()
             RtdGlobal.PositionServer.OnSTIPositionUpdate()
         Next
     End Sub
@@ -302,10 +302,10 @@ Public Class PositionData
     Public Sub RefreshAllData()
         ' SetAt adds or replaces each subscribed item, so every cell is resent even if nothing
         ' changed.
-        For Each objData As PositionItem In cPositionItems
-            RtdGlobal.mutex2.WaitOne()
-            RtdGlobal.SetAt(RtdGlobal.cPositionTopicsForUpdate, CStr(objData.nTopicID), objData)
-            RtdGlobal.mutex2.ReleaseMutex()
+        For Each positionItem As PositionItem In cPositionItems
+            RtdGlobal.positionTopicsMutex.WaitOne()
+            RtdGlobal.SetAt(RtdGlobal.cPositionTopicsForUpdate, CStr(positionItem.nTopicID), positionItem)
+            RtdGlobal.positionTopicsMutex.ReleaseMutex()
         Next
         RtdGlobal.PositionServer.OnSTIPositionUpdate()
     End Sub
@@ -670,12 +670,12 @@ Public Class PositionData
         End Set
     End Property
 
-    Property bMsgSnapShop() As Boolean
+    Property bMsgSnapShot() As Boolean
         Get
-            bMsgSnapShop = m_bMsgSnapShop
+            bMsgSnapShot = m_bMsgSnapShot
         End Get
         Set(ByVal value As Boolean)
-            m_bMsgSnapShop = value
+            m_bMsgSnapShot = value
         End Set
     End Property
 

@@ -13,7 +13,7 @@ Public Class PositionServer
     End Sub
     ' RTD interface functions
     Public Function ConnectData(TopicID As Integer, ByRef Strings As System.Array, ByRef GetNewValues As Boolean) As Object Implements Microsoft.Office.Interop.Excel.IRtdServer.ConnectData
-        Dim strTemp As String, d As PositionData, tempItem As PositionItem
+        Dim strSymInst As String, posData As PositionData, tempItem As PositionItem
         'only allows new values to be gotten
         GetNewValues = True
         'Strings(0) is symbol
@@ -39,17 +39,17 @@ Public Class PositionServer
             STIApp.SetModeXML(True)
             RtdGlobal.ExcelHandle.OnAutoEnable()
         End If
-        strTemp = strSym + "_" + strInst
-        If Lookup(cPositionMap, strTemp, objAcct) Then
-            If Lookup(objAcct, strAcct, d) Then
+        strSymInst = strSym + "_" + strInst
+        If Lookup(cPositionMap, strSymInst, objAcct) Then
+            If Lookup(objAcct, strAcct, posData) Then
                 'Need to check to see that the requesting metric is there
                 ' Items are kept per topic, so a second topic for the same metric (the account
                 ' written in another case, say) gets its own item and is refreshed too.
-                If Not Lookup(d.cPositionItems, CStr(TopicID), tempItem) Then
+                If Not Lookup(posData.cPositionItems, CStr(TopicID), tempItem) Then
                     'New TopicID
                     Dim strQuoteKey As String
                     tempItem = New PositionItem(strSym, strInst, strAcct, strMetric, TopicID)
-                    d.cPositionItems.Add(tempItem, CStr(TopicID))
+                    posData.cPositionItems.Add(tempItem, CStr(TopicID))
                     ' Keyed by TopicID converted to text. DisconnectData looks up by
                     ' CStr(TopicID), so both forms must match.
                     cPositionItems.Add(tempItem, TopicID)
@@ -77,14 +77,14 @@ Public Class PositionServer
                 End If
 
                 'Account not created yet
-                d = New PositionData
+                posData = New PositionData
                 ' The data must be stored and populated before the PositionItem is built, because
                 ' its constructor reads the value through FindData.
-                objAcct.Add(d, strAcct)
-                d.OnPositionUpdate(p)
+                objAcct.Add(posData, strAcct)
+                posData.OnPositionUpdate(p)
                 'create new tempItem
                 tempItem = New PositionItem(strSym, strInst, strAcct, strMetric, TopicID)
-                d.cPositionItems.Add(tempItem, CStr(TopicID))
+                posData.cPositionItems.Add(tempItem, CStr(TopicID))
                 cPositionItems.Add(tempItem, TopicID)
                 'New TopicID
                 If IsQuoteRequired(strMetric, strSym, strInst) Then
@@ -96,7 +96,7 @@ Public Class PositionServer
 
             End If
         Else
-            '  NEED TO CREATE BOTH objAcct and d and item
+            '  NEED TO CREATE BOTH objAcct and posData and item
             Dim p As structSTIPositionUpdate
             p = STIPosition.GetPositionInfoStruct(strSym, strInst, strAcct)
             If (p.bstrAcct = vbNullString) Or (p.bstrSym = vbNullString) Then
@@ -106,14 +106,14 @@ Public Class PositionServer
             End If
 
             objAcct = New Collection
-            d = New PositionData
-            d.OnPositionUpdate(p)
-            objAcct.Add(d, strAcct)
+            posData = New PositionData
+            posData.OnPositionUpdate(p)
+            objAcct.Add(posData, strAcct)
             ' Same ordering: the map entry must exist before the PositionItem reads its value.
-            cPositionMap.Add(objAcct, strTemp)
+            cPositionMap.Add(objAcct, strSymInst)
             'create new tempItem
             tempItem = New PositionItem(strSym, strInst, strAcct, strMetric, TopicID)
-            d.cPositionItems.Add(tempItem, CStr(TopicID))
+            posData.cPositionItems.Add(tempItem, CStr(TopicID))
             cPositionItems.Add(tempItem, TopicID)
             'New TopicID
             If IsQuoteRequired(strMetric, strSym, strInst) Then
@@ -137,18 +137,17 @@ Public Class PositionServer
 
     Public Sub DisconnectData(TopicID As Integer) Implements Microsoft.Office.Interop.Excel.IRtdServer.DisconnectData
         Dim item As PositionItem = cPositionItems(CStr(TopicID))
-        Dim strSym, strInst, strAcct, strMetric As String
+        Dim strSym, strInst, strAcct As String
         strSym = item.strSymbol
         strInst = item.strInst
         strAcct = item.strAccount
-        strMetric = item.strType
         Dim objAcct As Collection = cPositionMap(strSym + "_" + strInst)
-        Dim objPosCost As PositionData = objAcct(strAcct)
+        Dim posData As PositionData = objAcct(strAcct)
 
 
         ' Only the item is removed. The PositionData, its account entry and any quote registration
         ' stay in place.
-        objPosCost.cPositionItems.Remove(CStr(TopicID))
+        posData.cPositionItems.Remove(CStr(TopicID))
         cPositionItems.Remove(CStr(TopicID))
     End Sub
     ' If heartbeat returns -1, then the sever is terminated
@@ -159,23 +158,23 @@ Public Class PositionServer
     'Notification Function.. try to get away from using this, just use
     'the update mechanism to minimize the amount of ohysical calls to refresh
     Public Function RefreshData(ByRef TopicCount As Integer) As System.Array Implements Microsoft.Office.Interop.Excel.IRtdServer.RefreshData
-        ' mutex2 is held while cPositionTopicsForUpdate is copied and replaced, so other holders
-        ' of mutex2 cannot change it mid-copy. The result is 2 by N: row 0 holds TopicIDs and row
-        ' 1 holds values. The 1-based Collection maps to 0-based columns, so 3 pending topics fill
-        ' columns 0 to 2. With none pending, the array has no columns and TopicCount is 0.
-        mutex2.WaitOne()
-        Dim cStrArr(1, cPositionTopicsForUpdate.Count - 1) As Object
+        ' positionTopicsMutex is held while cPositionTopicsForUpdate is copied and replaced, so
+        ' other holders of it cannot change it mid-copy. The result is 2 by N: row 0 holds TopicIDs
+        ' and row 1 holds values. The 1-based Collection maps to 0-based columns, so 3 pending
+        ' topics fill columns 0 to 2. With none pending, the array has no columns and TopicCount is 0.
+        positionTopicsMutex.WaitOne()
+        Dim values(1, cPositionTopicsForUpdate.Count - 1) As Object
         Dim maxTopic As Integer = cPositionTopicsForUpdate.Count()
         For i As Integer = 1 To maxTopic
             Dim tempItem As PositionItem = cPositionTopicsForUpdate.Item(i)
-            cStrArr(0, i - 1) = tempItem.nTopicID
-            cStrArr(1, i - 1) = tempItem.objData
+            values(0, i - 1) = tempItem.nTopicID
+            values(1, i - 1) = tempItem.objData
         Next i
         TopicCount = maxTopic
         cPositionTopicsForUpdate = Nothing
         cPositionTopicsForUpdate = New Collection
-        mutex2.ReleaseMutex()
-        Return cStrArr
+        positionTopicsMutex.ReleaseMutex()
+        Return values
     End Function
     Public Function ServerStart(CallbackObject As Microsoft.Office.Interop.Excel.IRTDUpdateEvent) As Integer Implements Microsoft.Office.Interop.Excel.IRtdServer.ServerStart
         m_ExcelRTDUpdate = CallbackObject

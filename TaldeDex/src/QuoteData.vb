@@ -298,13 +298,13 @@ Public Class QuoteData
 			' when the queue is read.
 			oQuoteItem.objData = objData
 			' Add this quote update to the list of quotes to be updated on the TWS if it is not already there
-			' The lookup and the Add are made while holding mutex1, so RefreshData cannot
+			' The lookup and the Add are made while holding quoteTopicsMutex, so RefreshData cannot
 			' replace or read the list between them.
-			mutex1.WaitOne()
+			quoteTopicsMutex.WaitOne()
 			If Not Lookup(cQuoteTopicsForUpdate, CStr(oQuoteItem.nTopicID), quoteItemForUpdateList) Then
 				cQuoteTopicsForUpdate.Add(oQuoteItem, oQuoteItem.nTopicID)
 			End If
-			mutex1.ReleaseMutex()
+			quoteTopicsMutex.ReleaseMutex()
 			bUpdateQuotes = True
 			' The flag is set on every change; the server is notified directly only when
 			' bThrottleOnIdle is set.

@@ -31,7 +31,7 @@ Public Class QuoteServer
         Dim strSymAndExch As String
         'Creating a key from the symbol and exchange
         strSymAndExch = Strings(0) & "." & Strings(1)
-        Dim rtdFirstItem As QuoteItem
+        Dim rtdNewItem As QuoteItem
         ' The platform objects are created on the first topic that arrives, not in ServerStart.
         If IsNothing(STIPosition) Or IsNothing(STIQuote) Then 'Check to see if either STIQuote or STIPosition is NULL
             STIApp = New STIAppClass
@@ -50,9 +50,9 @@ Public Class QuoteServer
             ' The first topic for a key creates its QuoteData, marks the snapshot as requested and
             ' registers the symbol. The cell shows "Waiting..." until a refresh delivers a value.
             cQuotes.Add(rtdquote, strSymAndExch)
-            rtdFirstItem = New QuoteItem(strSymAndExch, strDataType, TopicID)
-            rtdquote.cQuoteItems.Add(rtdFirstItem, CStr(TopicID))
-            cQuoteItems.Add(rtdFirstItem, CStr(TopicID))
+            rtdNewItem = New QuoteItem(strSymAndExch, strDataType, TopicID)
+            rtdquote.cQuoteItems.Add(rtdNewItem, CStr(TopicID))
+            cQuoteItems.Add(rtdNewItem, CStr(TopicID))
             SetAt(cRequestedSnap, strSymAndExch, True)
             STIQuote.RegisterQuote(strSymbol, strExchange)
             Return "Waiting..."
@@ -62,24 +62,24 @@ Public Class QuoteServer
             ' A symbol listed in cMDXSymbols whose key has no snapshot request yet is registered
             ' again and answered with "Waiting...".
             If Lookup(cMDXSymbols, strSymbol, strSymbolandExchange) And Not Lookup(cRequestedSnap, strSymAndExch, bTest) Then
-                rtdFirstItem = New QuoteItem(strSymAndExch, strDataType, TopicID)
-                rtdquote.cQuoteItems.Add(rtdFirstItem, CStr(TopicID))
-                cQuoteItems.Add(rtdFirstItem, CStr(TopicID))
+                rtdNewItem = New QuoteItem(strSymAndExch, strDataType, TopicID)
+                rtdquote.cQuoteItems.Add(rtdNewItem, CStr(TopicID))
+                cQuoteItems.Add(rtdNewItem, CStr(TopicID))
                 SetAt(cRequestedSnap, strSymAndExch, True)
                 STIQuote.RegisterQuote(strSymbol, strExchange)
                 Return "Waiting..."
             End If
-            Dim rtdSecondItem As QuoteItem
+            Dim rtdItem As QuoteItem
             ' Items are kept per topic, so two topics for the same field of a quote (the symbol
             ' written in another case, say) each get their own item and are both refreshed.
-            If Not Lookup(rtdquote.cQuoteItems, CStr(TopicID), rtdSecondItem) Then
+            If Not Lookup(rtdquote.cQuoteItems, CStr(TopicID), rtdItem) Then
                 'If the item isn't in our collection then add it
-                rtdSecondItem = New QuoteItem(strSymAndExch, strDataType, TopicID)
-                rtdquote.cQuoteItems.Add(rtdSecondItem, CStr(TopicID))
-                cQuoteItems.Add(rtdSecondItem, CStr(TopicID))
+                rtdItem = New QuoteItem(strSymAndExch, strDataType, TopicID)
+                rtdquote.cQuoteItems.Add(rtdItem, CStr(TopicID))
+                cQuoteItems.Add(rtdItem, CStr(TopicID))
             End If
             'Tell them the data element they asked for
-            Return rtdSecondItem.objData
+            Return rtdItem.objData
         End If
     End Function
     ''' <summary>
@@ -91,10 +91,8 @@ Public Class QuoteServer
         Dim rtdquoteItem As QuoteItem
         rtdquoteItem = cQuoteItems(CStr(TopicID))
         Dim strSymAndExch As String
-        Dim strDataType As String
 
         strSymAndExch = rtdquoteItem.strSymAndExch
-        strDataType = rtdquoteItem.strType
         Dim rtdquote As QuoteData
         rtdquote = cQuotes(strSymAndExch)
         rtdquote.cQuoteItems.Remove(CStr(TopicID))
@@ -110,11 +108,11 @@ Public Class QuoteServer
         '        The Excel RTD Server has a method called Heartbeat, which is checked at regular intervals.
     End Function
     ''' <summary>
-    ''' mutex1 guards cQuoteTopicsForUpdate while it is copied out and replaced.
+    ''' quoteTopicsMutex guards cQuoteTopicsForUpdate while it is copied out and replaced.
     ''' </summary>
     Function RefreshData(ByRef TopicCount As Integer) As System.Array Implements Excel.IRtdServer.RefreshData
         'Getting the data from the object in the collection and populating into array
-        mutex1.WaitOne()
+        quoteTopicsMutex.WaitOne()
         'This code gets the new quote values and disseminates them to the cells
         Dim values(1, cQuoteTopicsForUpdate.Count - 1) As Object
         Dim loopCount As Integer
@@ -131,7 +129,7 @@ Public Class QuoteServer
         cQuoteTopicsForUpdate = Nothing
         ' A fresh Collection empties the pending list, so each change is sent once.
         cQuoteTopicsForUpdate = New Collection
-        mutex1.ReleaseMutex()
+        quoteTopicsMutex.ReleaseMutex()
         'Return a 2-dimensional array to Excel
         Return values
     End Function

@@ -69,8 +69,8 @@ Imports System.Runtime.InteropServices
 
     Public bErrorNotified As Boolean = False
 
-    Public mutex1 As New System.Threading.Mutex()
-    Public mutex2 As New System.Threading.Mutex()
+    Public quoteTopicsMutex As New System.Threading.Mutex()
+    Public positionTopicsMutex As New System.Threading.Mutex()
     Public bUpdateQuotes As Boolean = False
 
     Public bRegisteredForPositions As Boolean = False
@@ -529,7 +529,7 @@ Imports System.Runtime.InteropServices
         ' a snapshot, and the key is not in cLoadedPositions.
         If Not Lookup(cPositionSymAcct, strSymAcct, Nothing) Then
             cPositionSymAcct.Add(strSymAcct, strSymAcct)
-            If bPositionLinkAddNew And Not position.bMsgSnapShop _
+            If bPositionLinkAddNew And Not position.bMsgSnapShot _
                 And Not Lookup(cLoadedPositions, strSymAcct, strSymAcct) Then
                 ExcelHandle.OnNewPosition(position.strSymbol, position.strInstrument, position.strAcct)
             End If
