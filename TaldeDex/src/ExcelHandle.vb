@@ -28,17 +28,17 @@ Public Class ExcelHandle
     ''' OnSTIShutdown needs "Disable RTD", so the two must alternate or the lookup fails.
     ''' </summary>
     Public Sub OnAutoEnable()
-        Dim ccb1 As CommandBarPopup = CType(ExcelApp.CommandBars("Worksheet Menu Bar").Controls(RtdGlobal.strCurMenuTitle), CommandBarPopup)
-        Dim ccb11 As CommandBarButton = CType(ccb1.Controls("Enable RTD"), CommandBarButton)
-        Dim ccb2 As CommandBarButton = CType(ccb1.Controls("Quote Server..."), CommandBarButton)
-        Dim ccb21 As CommandBarButton = CType(ccb1.Controls("Position Server..."), CommandBarButton)
-        Dim ccb22 As CommandBarButton = CType(ccb1.Controls("Drag 'n Drop..."), CommandBarButton)
+        Dim popup As CommandBarPopup = CType(ExcelApp.CommandBars("Worksheet Menu Bar").Controls(RtdGlobal.strCurMenuTitle), CommandBarPopup)
+        Dim buttonEnable As CommandBarButton = CType(popup.Controls("Enable RTD"), CommandBarButton)
+        Dim buttonQuoteLink As CommandBarButton = CType(popup.Controls("Quote Server..."), CommandBarButton)
+        Dim buttonPositionLink As CommandBarButton = CType(popup.Controls("Position Server..."), CommandBarButton)
+        Dim buttonDragDrop As CommandBarButton = CType(popup.Controls("Drag 'n Drop..."), CommandBarButton)
 
-        ccb11.Caption = "Disable RTD"
-        ccb11.Enabled = True
-        ccb2.Enabled = True
-        ccb21.Enabled = True
-        ccb22.Enabled = True
+        buttonEnable.Caption = "Disable RTD"
+        buttonEnable.Enabled = True
+        buttonQuoteLink.Enabled = True
+        buttonPositionLink.Enabled = True
+        buttonDragDrop.Enabled = True
     End Sub
 
     ''' <summary>
@@ -46,17 +46,17 @@ Public Class ExcelHandle
     ''' until RTD is enabled again.
     ''' </summary>
     Public Sub OnSTIShutdown()
-        Dim ccb1 As CommandBarPopup = CType(ExcelApp.CommandBars("Worksheet Menu Bar").Controls(RtdGlobal.strCurMenuTitle), CommandBarPopup)
-        Dim ccb11 As CommandBarButton = CType(ccb1.Controls("Disable RTD"), CommandBarButton)
-        Dim ccb2 As CommandBarButton = CType(ccb1.Controls("Quote Server..."), CommandBarButton)
-        Dim ccb21 As CommandBarButton = CType(ccb1.Controls("Position Server..."), CommandBarButton)
-        Dim ccb22 As CommandBarButton = CType(ccb1.Controls("Drag 'n Drop..."), CommandBarButton)
+        Dim popup As CommandBarPopup = CType(ExcelApp.CommandBars("Worksheet Menu Bar").Controls(RtdGlobal.strCurMenuTitle), CommandBarPopup)
+        Dim buttonEnable As CommandBarButton = CType(popup.Controls("Disable RTD"), CommandBarButton)
+        Dim buttonQuoteLink As CommandBarButton = CType(popup.Controls("Quote Server..."), CommandBarButton)
+        Dim buttonPositionLink As CommandBarButton = CType(popup.Controls("Position Server..."), CommandBarButton)
+        Dim buttonDragDrop As CommandBarButton = CType(popup.Controls("Drag 'n Drop..."), CommandBarButton)
 
-        ccb11.Caption = "Enable RTD"
-        ccb11.Enabled = True
-        ccb2.Enabled = False
-        ccb21.Enabled = False
-        ccb22.Enabled = False
+        buttonEnable.Caption = "Enable RTD"
+        buttonEnable.Enabled = True
+        buttonQuoteLink.Enabled = False
+        buttonPositionLink.Enabled = False
+        buttonDragDrop.Enabled = False
     End Sub
 
     ''' <summary>
@@ -75,7 +75,6 @@ Public Class ExcelHandle
 
     Public Sub OnQuoteLinkConnect()
         Dim listSheetSym As New Collection  ' strFormattedSym & " (" & strFormattedExch & ")"
-        Dim listSym As New Collection       ' used to check things at order entry time like short
         Dim i As Integer, k As Integer
         Dim nCurrentRow As Integer, nCurrentColumn As Integer
 
@@ -457,7 +456,7 @@ Public Class ExcelHandle
                 ' Splitting "$A$3:$C$6" on "$" gives "", "A", "3:", "C", "6". Items 1 and 4
                 ' then build "$A$6", which is the first used column on the last used row. A
                 ' single-cell address such as "$B$2" has no ":" and is used as it stands.
-                strLocalUsedAddress = "$" + CStr(sArray.GetValue(1)) + "$" + CStr(sArray.GetValue(4))
+                strLocalUsedAddress = "$" + sArray(1) + "$" + sArray(4)
             End If
 
             ' ok, now we know our range, beit full from A1 or partial
@@ -467,8 +466,8 @@ Public Class ExcelHandle
             nCurrentColumn = Worksheet.Range(strLocalUsedAddress).Column
 
             ' now insert the row at the end of the worksheet, since we clicked in A1 the workaround may be to get last row to avoid shifting wrong stuff
-            Dim rngZebra As Range = Worksheet.Range(strLocalUsedAddress)
-            Dim rngNewRow As Range = rngZebra.EntireRow
+            Dim rngUsed As Range = Worksheet.Range(strLocalUsedAddress)
+            Dim rngNewRow As Range = rngUsed.EntireRow
             rngNewRow = rngNewRow.Offset(1, 0)
             ' The whole row is inserted one past the used range, so nothing inside the used
             ' range moves.
@@ -497,10 +496,10 @@ Public Class ExcelHandle
             ' we will insert a row on the sheet before adding our position, so easy...
 
             ' next get the range to insert before, add the entire row
-            Dim rngZebra As Range = Worksheet.Range(RtdGlobal.strNewPosSettingsCustomCell).EntireRow
+            Dim rngCustomRow As Range = Worksheet.Range(RtdGlobal.strNewPosSettingsCustomCell).EntireRow
             ' Inserting the entire row shifts the custom cell's row and everything under it
             ' down by one. The address then names a blank row, which gets filled next.
-            rngZebra.Insert(XlDirection.xlDown)          ' now the row which the cell is in is free to be filled
+            rngCustomRow.Insert(XlDirection.xlDown)          ' now the row which the cell is in is free to be filled
 
             ' This is read after the insert. The address is text, so it resolves to the same
             ' row number as before, now blank.
@@ -540,7 +539,7 @@ Public Class ExcelHandle
                 sArray = Split(strLocalUsedAddress, "$")
                 ' The same split turns "$A$3:$C$6" into "$A$6", the first used column on the
                 ' last used row. A single-cell used range is kept as is.
-                strLocalUsedAddress = "$" + CStr(sArray.GetValue(1)) + "$" + CStr(sArray.GetValue(4))
+                strLocalUsedAddress = "$" + sArray(1) + "$" + sArray(4)
             End If
 
             ' ok, now we know our range, beit full from A1 or partial
@@ -884,22 +883,22 @@ Public Class ExcelHandle
             For i = 0 To dndInfo.m_listSymb.Count - 1
                 ' we get our sym & acct pair out first
                 '' Following block modified to accomodate X 
-                Dim strExcelSym As String = "E"
-                Dim strSymbol As String = CStr(dndInfo.m_listSymb.Item(i))
+                Dim strInst As String = "E"
+                Dim strSymbol As String = dndInfo.m_listSymb(i)
                 Dim strPrettySym As String = strSymbol  'this one gets modified if it has opra suffix
                 Dim strAcct As String = ""
 
                 ' When fewer accounts than symbols were decoded, the remaining rows get an
                 ' empty account.
                 If i < dndInfo.m_listAcct.Count Then
-                    strAcct = CStr(dndInfo.m_listAcct.Item(i))
+                    strAcct = dndInfo.m_listAcct(i)
                 End If
 
                 ' A symbol ending in ".O" is sent as instrument "O" with the suffix removed,
                 ' so "ABC.O" becomes "ABC" and "O". Any other symbol is sent as "E".
                 If strSymbol.EndsWith(".O") Then
                     strPrettySym = Replace(strSymbol, ".O", "")
-                    strExcelSym = "O"
+                    strInst = "O"
                 End If
 
                 '' END MODIFIED BLOCK 
@@ -910,7 +909,7 @@ Public Class ExcelHandle
                     ElseIf RtdGlobal.cDragDropPositionColumns(j + 1) = "Account" Then
                         Target.Formula = strAcct
                     Else
-                        Target.Formula = PositionFormula(strPrettySym, strExcelSym, strAcct, RtdGlobal.cDragDropPositionColumns(j + 1))
+                        Target.Formula = PositionFormula(strPrettySym, strInst, strAcct, RtdGlobal.cDragDropPositionColumns(j + 1))
                     End If
                 Next
                 nCurrentRow = nCurrentRow + 1

@@ -61,13 +61,12 @@ Public Class PositionLink
 
         'Set textboxPositionLinkCellRange.Text to Excel's current selection's address
         rangeInfo = CType(RtdGlobal.ExcelHandle.ExcelApp.Selection, Range)
-        textboxPositionLinkCellRange.Text = rangeInfo.Address(System.Reflection.Missing.Value, System.Reflection.Missing.Value, XlReferenceStyle.xlA1, System.Reflection.Missing.Value, System.Reflection.Missing.Value)
+        textboxPositionLinkCellRange.Text = rangeInfo.Address(ReferenceStyle:=XlReferenceStyle.xlA1)
 
         'Set textboxPositionLinkPasteCell.Text to address of Excel's current active cell
-        rangeInfo = CType(RtdGlobal.ExcelHandle.ExcelApp.Selection, Range)
         ' ActiveCell is a single cell inside the selection. With A1:B5 selected from A1, this
         ' gives "$A$1".
-        textboxPositionLinkPasteCell.Text = RtdGlobal.ExcelHandle.ExcelApp.ActiveCell.Address(System.Reflection.Missing.Value, System.Reflection.Missing.Value, XlReferenceStyle.xlA1, System.Reflection.Missing.Value, System.Reflection.Missing.Value)
+        textboxPositionLinkPasteCell.Text = RtdGlobal.ExcelHandle.ExcelApp.ActiveCell.Address(ReferenceStyle:=XlReferenceStyle.xlA1)
 
         'Set userform object's properties from stored settings
         If bPositionLinkHeaders = True Then
@@ -166,7 +165,7 @@ Public Class PositionLink
             ' made. Both addresses are checked before any stored setting changes, so bad input
             ' leaves the saved settings untouched. The cell range is checked even when "Get all"
             ' is chosen.
-            rangeItem = CType(RtdGlobal.ExcelHandle.Worksheet, _Worksheet).Range(textboxPositionLinkCellRange.Text)
+            rangeItem = RtdGlobal.ExcelHandle.Worksheet.Range(textboxPositionLinkCellRange.Text)
         Catch err As Exception
             MsgBox("The cell range you have entered for the location" & ControlChars.CrLf &
                 "of the symbol/account information is invalid.", MsgBoxStyle.Exclamation)
@@ -175,7 +174,7 @@ Public Class PositionLink
 
         'Make sure paste cell is valid
         Try
-            rangeTarget = CType(RtdGlobal.ExcelHandle.Worksheet, _Worksheet).Range(textboxPositionLinkPasteCell.Text)
+            rangeTarget = RtdGlobal.ExcelHandle.Worksheet.Range(textboxPositionLinkPasteCell.Text)
         Catch err As Exception
             MsgBox("The cell you have entered for the insertion point" & ControlChars.CrLf &
                 "of the position data is invalid.", MsgBoxStyle.Exclamation)

@@ -182,16 +182,6 @@ namespace Microsoft.Office.Interop.Excel
         }
     }
 
-    /// <summary>The interface PositionLink casts a Worksheet to.</summary>
-    public interface _Worksheet
-    {
-        string Name { get; set; }
-        Range Range(object Cell1, object Cell2 = null);
-        Range Cells { get; }
-        Range UsedRange { get; }
-        void Activate();
-    }
-
     internal sealed class Cell
     {
         public Worksheet Sheet;
@@ -201,7 +191,7 @@ namespace Microsoft.Office.Interop.Excel
         public Topic Topic;
     }
 
-    public class Worksheet : _Worksheet
+    public class Worksheet
     {
         internal const int MaxRows = 1048576, MaxCols = 16384;
         internal readonly Workbook Book;
