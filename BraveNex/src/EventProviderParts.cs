@@ -141,7 +141,7 @@ namespace BraveNex
 
     internal sealed partial class _ISTIPositionEvents_EventProvider
     {
-        private void Finalize()
+        private void ReleaseEventSinks()
         {
             lock (this)
             {
@@ -161,7 +161,7 @@ namespace BraveNex
 
     internal sealed partial class _ISTIBookEvents_EventProvider
     {
-        private void Finalize()
+        private void ReleaseEventSinks()
         {
             lock (this)
             {
@@ -181,7 +181,7 @@ namespace BraveNex
 
     internal sealed partial class _ISTIEventsEvents_EventProvider
     {
-        private void Finalize()
+        private void ReleaseEventSinks()
         {
             lock (this)
             {

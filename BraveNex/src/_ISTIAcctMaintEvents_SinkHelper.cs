@@ -22,12 +22,11 @@ namespace BraveNex
         /// one used to disconnect.
         /// </summary>
         public int m_dwCookie;
-        public void OnSTIAcctUpdate(ref structSTIAcctUpdate a)
+        public void OnSTIAcctUpdate(ref structSTIAcctUpdate update)
         {
             if (m_OnSTIAcctUpdateDelegate != null)
             {
-                m_OnSTIAcctUpdateDelegate(ref a);
-                return;
+                m_OnSTIAcctUpdateDelegate(ref update);
             }
         }
 
@@ -41,16 +40,14 @@ namespace BraveNex
             if (m_OnSTIShutdownDelegate != null)
             {
                 m_OnSTIShutdownDelegate();
-                return;
             }
         }
 
-        public void OnSTIAcctUpdateXML(ref string a)
+        public void OnSTIAcctUpdateXML(ref string xml)
         {
             if (m_OnSTIAcctUpdateXMLDelegate != null)
             {
-                m_OnSTIAcctUpdateXMLDelegate(ref a);
-                return;
+                m_OnSTIAcctUpdateXMLDelegate(ref xml);
             }
         }
 

@@ -188,7 +188,7 @@ namespace BraveNex
         #region IDisposable Members
         public void Dispose()
         {
-            Finalize();
+            ReleaseEventSinks();
             // Cleanup has already run, so the runtime is told not to finalize this object again.
             GC.SuppressFinalize(this);
         }

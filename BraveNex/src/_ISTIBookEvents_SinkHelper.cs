@@ -25,10 +25,10 @@ namespace BraveNex
         /// <summary>
         /// The struct is passed by ref, so a handler's changes reach the caller.
         /// </summary>
-        public void OnSTIBookUpdate(ref structSTIBookUpdate a)
+        public void OnSTIBookUpdate(ref structSTIBookUpdate update)
         {
             if (m_OnSTIBookUpdateDelegate != null)
-                m_OnSTIBookUpdateDelegate(ref a);
+                m_OnSTIBookUpdateDelegate(ref update);
         }
 
         public void OnSTIShutdown()
@@ -37,10 +37,10 @@ namespace BraveNex
                 m_OnSTIShutdownDelegate();
         }
 
-        public void OnSTIBookUpdateXML(ref string a)
+        public void OnSTIBookUpdateXML(ref string xml)
         {
             if (m_OnSTIBookUpdateXMLDelegate != null)
-                m_OnSTIBookUpdateXMLDelegate(ref a);
+                m_OnSTIBookUpdateXMLDelegate(ref xml);
         }
     }
 }

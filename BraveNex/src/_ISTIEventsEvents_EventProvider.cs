@@ -1268,12 +1268,12 @@ namespace BraveNex
 		}
 
 		/// <summary>
-		/// Runs the class's Finalize logic now, then stops the garbage collector from running the
-		/// finalizer again for this instance.
+		/// Releases the event sinks now, then stops the garbage collector from finalizing this
+		/// instance.
 		/// </summary>
 		public void Dispose()
 		{
-			Finalize();
+			ReleaseEventSinks();
 			GC.SuppressFinalize(this);
 		}
 	}

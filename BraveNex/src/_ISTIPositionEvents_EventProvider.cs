@@ -191,7 +191,7 @@ namespace BraveNex
         #region IDisposable Members
         public void Dispose()
         {
-            Finalize();
+            ReleaseEventSinks();
             // Prevents the runtime from running the finalizer after cleanup has already been done
             // explicitly.
             GC.SuppressFinalize(this);

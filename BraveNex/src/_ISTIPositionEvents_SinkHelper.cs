@@ -25,10 +25,10 @@ namespace BraveNex
         /// <summary>
         /// The struct is passed by ref, so a handler's changes reach the caller.
         /// </summary>
-        public void OnSTIPositionUpdate(ref structSTIPositionUpdate a)
+        public void OnSTIPositionUpdate(ref structSTIPositionUpdate update)
         {
             if (m_OnSTIPositionUpdateDelegate != null)
-                m_OnSTIPositionUpdateDelegate(ref a);
+                m_OnSTIPositionUpdateDelegate(ref update);
         }
 
         public void OnSTIShutdown()
@@ -40,10 +40,10 @@ namespace BraveNex
         /// <summary>
         /// The string is passed by ref, so a reassignment in the handler reaches the caller.
         /// </summary>
-        public void OnSTIPositionUpdateXML(ref string a)
+        public void OnSTIPositionUpdateXML(ref string xml)
         {
             if (m_OnSTIPositionUpdateXMLDelegate != null)
-                m_OnSTIPositionUpdateXMLDelegate(ref a);
+                m_OnSTIPositionUpdateXMLDelegate(ref xml);
         }
     }
 }

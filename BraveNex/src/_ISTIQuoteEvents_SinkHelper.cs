@@ -41,23 +41,21 @@ namespace BraveNex
         /// passes the argument by ref, so a handler may replace the value seen by the caller. An
         /// exception thrown by a handler is not caught here.
         /// </summary>
-        public void OnSTIQuoteUpdate(ref structSTIQuoteUpdate a)
+        public void OnSTIQuoteUpdate(ref structSTIQuoteUpdate update)
         {
             // The field is read twice, once for the check and once for the call. If another thread
             // clears it between the two reads, the call can hit a null delegate.
             if (m_OnSTIQuoteUpdateDelegate != null)
             {
-                m_OnSTIQuoteUpdateDelegate(ref a);
-                return;
+                m_OnSTIQuoteUpdateDelegate(ref update);
             }
         }
 
-        public void OnSTIQuoteSnap(ref structSTIQuoteSnap a)
+        public void OnSTIQuoteSnap(ref structSTIQuoteSnap snap)
         {
             if (m_OnSTIQuoteSnapDelegate != null)
             {
-                m_OnSTIQuoteSnapDelegate(ref a);
-                return;
+                m_OnSTIQuoteSnapDelegate(ref snap);
             }
         }
 
@@ -70,34 +68,30 @@ namespace BraveNex
             if (m_OnSTIShutdownDelegate != null)
             {
                 m_OnSTIShutdownDelegate();
-                return;
             }
         }
 
-        public void OnSTIQuoteRqst(ref structSTIQuoteRqst a)
+        public void OnSTIQuoteRqst(ref structSTIQuoteRqst request)
         {
             if (m_OnSTIQuoteRqstDelegate != null)
             {
-                m_OnSTIQuoteRqstDelegate(ref a);
-                return;
+                m_OnSTIQuoteRqstDelegate(ref request);
             }
         }
 
-        public void OnSTIGreeksUpdate(ref structSTIGreeksUpdate a)
+        public void OnSTIGreeksUpdate(ref structSTIGreeksUpdate update)
         {
             if (m_OnSTIGreeksUpdateDelegate != null)
             {
-                m_OnSTIGreeksUpdateDelegate(ref a);
-                return;
+                m_OnSTIGreeksUpdateDelegate(ref update);
             }
         }
 
-        public void OnSTINewsUpdate(ref structSTINewsUpdate a)
+        public void OnSTINewsUpdate(ref structSTINewsUpdate update)
         {
             if (m_OnSTINewsUpdateDelegate != null)
             {
-                m_OnSTINewsUpdateDelegate(ref a);
-                return;
+                m_OnSTINewsUpdateDelegate(ref update);
             }
         }
 
@@ -105,66 +99,59 @@ namespace BraveNex
         /// The XML forms carry the same kinds of events as strings. The string may be null, and it
         /// goes to the handler without being parsed or checked.
         /// </summary>
-        public void OnSTIQuoteUpdateXML(ref string a)
+        public void OnSTIQuoteUpdateXML(ref string xml)
         {
             if (m_OnSTIQuoteUpdateXMLDelegate != null)
             {
-                m_OnSTIQuoteUpdateXMLDelegate(ref a);
-                return;
+                m_OnSTIQuoteUpdateXMLDelegate(ref xml);
             }
         }
 
-        public void OnSTIQuoteSnapXML(ref string a)
+        public void OnSTIQuoteSnapXML(ref string xml)
         {
             if (m_OnSTIQuoteSnapXMLDelegate != null)
             {
-                m_OnSTIQuoteSnapXMLDelegate(ref a);
-                return;
+                m_OnSTIQuoteSnapXMLDelegate(ref xml);
             }
         }
 
-        public void OnSTIQuoteRqstXML(ref string a)
+        public void OnSTIQuoteRqstXML(ref string xml)
         {
             if (m_OnSTIQuoteRqstXMLDelegate != null)
             {
-                m_OnSTIQuoteRqstXMLDelegate(ref a);
-                return;
+                m_OnSTIQuoteRqstXMLDelegate(ref xml);
             }
         }
 
-        public void OnSTIGreeksUpdateXML(ref string a)
+        public void OnSTIGreeksUpdateXML(ref string xml)
         {
             if (m_OnSTIGreeksUpdateXMLDelegate != null)
             {
-                m_OnSTIGreeksUpdateXMLDelegate(ref a);
-                return;
+                m_OnSTIGreeksUpdateXMLDelegate(ref xml);
             }
         }
 
-        public void OnSTINewsUpdateXML(ref string a)
+        public void OnSTINewsUpdateXML(ref string xml)
         {
             if (m_OnSTINewsUpdateXMLDelegate != null)
             {
-                m_OnSTINewsUpdateXMLDelegate(ref a);
-                return;
+                m_OnSTINewsUpdateXMLDelegate(ref xml);
             }
         }
 
-        public void OnSTIL2Update(ref structSTIL2Update a)
+        public void OnSTIL2Update(ref structSTIL2Update update)
         {
             if (m_OnSTIL2UpdateDelegate != null)
             {
-                m_OnSTIL2UpdateDelegate(ref a);
-                return;
+                m_OnSTIL2UpdateDelegate(ref update);
             }
         }
 
-        public void OnSTIL2UpdateXML(ref string a)
+        public void OnSTIL2UpdateXML(ref string xml)
         {
             if (m_OnSTIL2UpdateXMLDelegate != null)
             {
-                m_OnSTIL2UpdateXMLDelegate(ref a);
-                return;
+                m_OnSTIL2UpdateXMLDelegate(ref xml);
             }
         }
 
@@ -172,39 +159,35 @@ namespace BraveNex
         /// The level-2 reply arrives as an untyped array. Its element type and length are not
         /// checked here, so the handler has to test them itself.
         /// </summary>
-        public void OnSTIL2Reply(ref System.Array a)
+        public void OnSTIL2Reply(ref System.Array updates)
         {
             if (m_OnSTIL2ReplyDelegate != null)
             {
-                m_OnSTIL2ReplyDelegate(ref a);
-                return;
+                m_OnSTIL2ReplyDelegate(ref updates);
             }
         }
 
-        public void OnSTIL2ReplyXML(ref string a)
+        public void OnSTIL2ReplyXML(ref string xml)
         {
             if (m_OnSTIL2ReplyXMLDelegate != null)
             {
-                m_OnSTIL2ReplyXMLDelegate(ref a);
-                return;
+                m_OnSTIL2ReplyXMLDelegate(ref xml);
             }
         }
 
-        public void OnSTIScannerUpdate(ref structSTIScannerUpdate a)
+        public void OnSTIScannerUpdate(ref structSTIScannerUpdate update)
         {
             if (m_OnSTIScannerUpdateDelegate != null)
             {
-                m_OnSTIScannerUpdateDelegate(ref a);
-                return;
+                m_OnSTIScannerUpdateDelegate(ref update);
             }
         }
 
-        public void OnSTIScannerUpdateXML(ref string a)
+        public void OnSTIScannerUpdateXML(ref string xml)
         {
             if (m_OnSTIScannerUpdateXMLDelegate != null)
             {
-                m_OnSTIScannerUpdateXMLDelegate(ref a);
-                return;
+                m_OnSTIScannerUpdateXMLDelegate(ref xml);
             }
         }
 
