@@ -89,8 +89,8 @@ namespace Microsoft.Office.Interop.Excel
         /// returns the text to show.</summary>
         internal string Bind(Cell cell, string formula)
         {
-            string[] a = Parse(formula);
-            string key = a == null ? null : string.Join("\u001f", a.Where((s, i) => i != 1));
+            string[] args = Parse(formula);
+            string key = args == null ? null : string.Join("\u001f", args.Where((s, i) => i != 1));
             Topic old, t;
             lock (Sync)
             {
@@ -98,8 +98,8 @@ namespace Microsoft.Office.Interop.Excel
                 if (old != null && old.Key == key) return Text(old.Value);
             }
             if (old != null) Unbind(cell, old);
-            if (a == null) return formula;
-            if (a.Length < 3 || a[0].Length == 0) return "#N/A";
+            if (args == null) return formula;
+            if (args.Length < 3 || args[0].Length == 0) return "#N/A";
             lock (Sync)
             {
                 bool shared = byKey.TryGetValue(key, out t);
@@ -110,9 +110,9 @@ namespace Microsoft.Office.Interop.Excel
             }
             try
             {
-                var slot = Start(a[0]);
+                var slot = Start(args[0]);
                 lock (Sync) t.Slot = slot;
-                Array strings = a.Skip(2).Cast<object>().ToArray();   // a variant array, as from Excel
+                Array strings = args.Skip(2).Cast<object>().ToArray();   // a variant array, as from Excel
                 bool getNew = true;
                 object v = slot.Server.ConnectData(t.Id, ref strings, ref getNew);
                 lock (Sync)
@@ -174,19 +174,19 @@ namespace Microsoft.Office.Interop.Excel
         internal void Refresh(ServerSlot slot)
         {
             int count = 0;
-            Array a;
-            try { a = slot.Server.RefreshData(ref count); }
+            Array values;
+            try { values = slot.Server.RefreshData(ref count); }
             catch (Exception) { return; }
-            if (a == null || a.Rank != 2) return;
-            int b0 = a.GetLowerBound(0), b1 = a.GetLowerBound(1);
-            for (int i = 0; i < a.GetLength(1); i++)
+            if (values == null || values.Rank != 2) return;
+            int b0 = values.GetLowerBound(0), b1 = values.GetLowerBound(1);
+            for (int i = 0; i < values.GetLength(1); i++)
             {
-                object v = a.GetValue(b0 + 1, b1 + i);
+                object v = values.GetValue(b0 + 1, b1 + i);
                 Topic t;
                 List<Cell> cells;
                 lock (Sync)
                 {
-                    if (!byId.TryGetValue(Convert.ToInt32(a.GetValue(b0, b1 + i)), out t) || t.Slot != slot) continue;
+                    if (!byId.TryGetValue(Convert.ToInt32(values.GetValue(b0, b1 + i)), out t) || t.Slot != slot) continue;
                     t.Value = v;
                     t.Refreshed = true;
                     cells = t.Cells.ToList();

@@ -19,7 +19,7 @@ namespace BraveNex
         [UnmanagedFunctionPointer(CallingConvention.StdCall)] delegate int AdviseFn(IntPtr self, IntPtr pUnkSink, out int cookie);
         [UnmanagedFunctionPointer(CallingConvention.StdCall)] delegate int UnadviseFn(IntPtr self, int cookie);
 
-        const int S_OK = 0, E_NOTIMPL = unchecked((int)0x80004001), E_NOINTERFACE = unchecked((int)0x80004002),
+        internal const int S_OK = 0, E_NOTIMPL = unchecked((int)0x80004001), E_NOINTERFACE = unchecked((int)0x80004002),
             E_POINTER = unchecked((int)0x80004003), CONNECT_E_NOCONNECTION = unchecked((int)0x80040200),
             CONNECT_E_CANNOTCONNECT = unchecked((int)0x80040202);
         static readonly Guid IID_IUnknown = new Guid("00000000-0000-0000-C000-000000000046");

@@ -40,10 +40,10 @@ namespace BraveNex
                 object provider;
                 if (!providers.TryGetValue(typeof(T), out provider))
                 {
-                    var a = (ComEventInterfaceAttribute)Attribute.GetCustomAttribute(typeof(T), typeof(ComEventInterfaceAttribute));
-                    if (a == null)
+                    var attribute = (ComEventInterfaceAttribute)Attribute.GetCustomAttribute(typeof(T), typeof(ComEventInterfaceAttribute));
+                    if (attribute == null)
                         throw new ArgumentException(typeof(T).Name + " has no [ComEventInterface].");
-                    provider = Activator.CreateInstance(a.EventProvider,
+                    provider = Activator.CreateInstance(attribute.EventProvider,
                         BindingFlags.Instance | BindingFlags.Public | BindingFlags.NonPublic, null, new object[] { this }, null);
                     providers.Add(typeof(T), provider);
                 }
@@ -74,7 +74,7 @@ namespace BraveNex
         {
             ConnectionPoint cp;
             if (!points.TryGetValue(riid, out cp))
-                throw new COMException("No connection point for " + riid, unchecked((int)0x80040200));
+                throw new COMException("No connection point for " + riid, ConnectionPoint.CONNECT_E_NOCONNECTION);
             ppCP = cp.Wrap();
         }
 

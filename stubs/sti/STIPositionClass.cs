@@ -49,10 +49,10 @@ namespace BraveNex
 
         Action SendPosition(structSTIPositionUpdate p) { return () => Send(typeof(_ISTIPositionEvents), "OnSTIPositionUpdate", p); }
 
-        _ISTIPositionEvents_Event E { get { return Events<_ISTIPositionEvents_Event>(); } }
+        _ISTIPositionEvents_Event Provider { get { return Events<_ISTIPositionEvents_Event>(); } }
 
-        event _ISTIPositionEvents_OnSTIPositionUpdateEventHandler _ISTIPositionEvents_Event.OnSTIPositionUpdate { add { E.OnSTIPositionUpdate += value; } remove { E.OnSTIPositionUpdate -= value; } }
-        event _ISTIPositionEvents_OnSTIShutdownEventHandler _ISTIPositionEvents_Event.OnSTIShutdown { add { E.OnSTIShutdown += value; } remove { E.OnSTIShutdown -= value; } }
-        event _ISTIPositionEvents_OnSTIPositionUpdateXMLEventHandler _ISTIPositionEvents_Event.OnSTIPositionUpdateXML { add { E.OnSTIPositionUpdateXML += value; } remove { E.OnSTIPositionUpdateXML -= value; } }
+        event _ISTIPositionEvents_OnSTIPositionUpdateEventHandler _ISTIPositionEvents_Event.OnSTIPositionUpdate { add { Provider.OnSTIPositionUpdate += value; } remove { Provider.OnSTIPositionUpdate -= value; } }
+        event _ISTIPositionEvents_OnSTIShutdownEventHandler _ISTIPositionEvents_Event.OnSTIShutdown { add { Provider.OnSTIShutdown += value; } remove { Provider.OnSTIShutdown -= value; } }
+        event _ISTIPositionEvents_OnSTIPositionUpdateXMLEventHandler _ISTIPositionEvents_Event.OnSTIPositionUpdateXML { add { Provider.OnSTIPositionUpdateXML += value; } remove { Provider.OnSTIPositionUpdateXML -= value; } }
     }
 }

@@ -90,24 +90,24 @@ namespace BraveNex
 
         Action SendUpdate(structSTIQuoteUpdate update) { return () => Send(typeof(_ISTIQuoteEvents), "OnSTIQuoteUpdate", update); }
 
-        _ISTIQuoteEvents_Event E { get { return Events<_ISTIQuoteEvents_Event>(); } }
+        _ISTIQuoteEvents_Event Provider { get { return Events<_ISTIQuoteEvents_Event>(); } }
 
-        event _ISTIQuoteEvents_OnSTIQuoteUpdateEventHandler _ISTIQuoteEvents_Event.OnSTIQuoteUpdate { add { E.OnSTIQuoteUpdate += value; } remove { E.OnSTIQuoteUpdate -= value; } }
-        event _ISTIQuoteEvents_OnSTIQuoteSnapEventHandler _ISTIQuoteEvents_Event.OnSTIQuoteSnap { add { E.OnSTIQuoteSnap += value; } remove { E.OnSTIQuoteSnap -= value; } }
-        event _ISTIQuoteEvents_OnSTIShutdownEventHandler _ISTIQuoteEvents_Event.OnSTIShutdown { add { E.OnSTIShutdown += value; } remove { E.OnSTIShutdown -= value; } }
-        event _ISTIQuoteEvents_OnSTIQuoteRqstEventHandler _ISTIQuoteEvents_Event.OnSTIQuoteRqst { add { E.OnSTIQuoteRqst += value; } remove { E.OnSTIQuoteRqst -= value; } }
-        event _ISTIQuoteEvents_OnSTIGreeksUpdateEventHandler _ISTIQuoteEvents_Event.OnSTIGreeksUpdate { add { E.OnSTIGreeksUpdate += value; } remove { E.OnSTIGreeksUpdate -= value; } }
-        event _ISTIQuoteEvents_OnSTINewsUpdateEventHandler _ISTIQuoteEvents_Event.OnSTINewsUpdate { add { E.OnSTINewsUpdate += value; } remove { E.OnSTINewsUpdate -= value; } }
-        event _ISTIQuoteEvents_OnSTIQuoteUpdateXMLEventHandler _ISTIQuoteEvents_Event.OnSTIQuoteUpdateXML { add { E.OnSTIQuoteUpdateXML += value; } remove { E.OnSTIQuoteUpdateXML -= value; } }
-        event _ISTIQuoteEvents_OnSTIQuoteSnapXMLEventHandler _ISTIQuoteEvents_Event.OnSTIQuoteSnapXML { add { E.OnSTIQuoteSnapXML += value; } remove { E.OnSTIQuoteSnapXML -= value; } }
-        event _ISTIQuoteEvents_OnSTIQuoteRqstXMLEventHandler _ISTIQuoteEvents_Event.OnSTIQuoteRqstXML { add { E.OnSTIQuoteRqstXML += value; } remove { E.OnSTIQuoteRqstXML -= value; } }
-        event _ISTIQuoteEvents_OnSTIGreeksUpdateXMLEventHandler _ISTIQuoteEvents_Event.OnSTIGreeksUpdateXML { add { E.OnSTIGreeksUpdateXML += value; } remove { E.OnSTIGreeksUpdateXML -= value; } }
-        event _ISTIQuoteEvents_OnSTINewsUpdateXMLEventHandler _ISTIQuoteEvents_Event.OnSTINewsUpdateXML { add { E.OnSTINewsUpdateXML += value; } remove { E.OnSTINewsUpdateXML -= value; } }
-        event _ISTIQuoteEvents_OnSTIL2UpdateEventHandler _ISTIQuoteEvents_Event.OnSTIL2Update { add { E.OnSTIL2Update += value; } remove { E.OnSTIL2Update -= value; } }
-        event _ISTIQuoteEvents_OnSTIL2UpdateXMLEventHandler _ISTIQuoteEvents_Event.OnSTIL2UpdateXML { add { E.OnSTIL2UpdateXML += value; } remove { E.OnSTIL2UpdateXML -= value; } }
-        event _ISTIQuoteEvents_OnSTIL2ReplyEventHandler _ISTIQuoteEvents_Event.OnSTIL2Reply { add { E.OnSTIL2Reply += value; } remove { E.OnSTIL2Reply -= value; } }
-        event _ISTIQuoteEvents_OnSTIL2ReplyXMLEventHandler _ISTIQuoteEvents_Event.OnSTIL2ReplyXML { add { E.OnSTIL2ReplyXML += value; } remove { E.OnSTIL2ReplyXML -= value; } }
-        event _ISTIQuoteEvents_OnSTIScannerUpdateEventHandler _ISTIQuoteEvents_Event.OnSTIScannerUpdate { add { E.OnSTIScannerUpdate += value; } remove { E.OnSTIScannerUpdate -= value; } }
-        event _ISTIQuoteEvents_OnSTIScannerUpdateXMLEventHandler _ISTIQuoteEvents_Event.OnSTIScannerUpdateXML { add { E.OnSTIScannerUpdateXML += value; } remove { E.OnSTIScannerUpdateXML -= value; } }
+        event _ISTIQuoteEvents_OnSTIQuoteUpdateEventHandler _ISTIQuoteEvents_Event.OnSTIQuoteUpdate { add { Provider.OnSTIQuoteUpdate += value; } remove { Provider.OnSTIQuoteUpdate -= value; } }
+        event _ISTIQuoteEvents_OnSTIQuoteSnapEventHandler _ISTIQuoteEvents_Event.OnSTIQuoteSnap { add { Provider.OnSTIQuoteSnap += value; } remove { Provider.OnSTIQuoteSnap -= value; } }
+        event _ISTIQuoteEvents_OnSTIShutdownEventHandler _ISTIQuoteEvents_Event.OnSTIShutdown { add { Provider.OnSTIShutdown += value; } remove { Provider.OnSTIShutdown -= value; } }
+        event _ISTIQuoteEvents_OnSTIQuoteRqstEventHandler _ISTIQuoteEvents_Event.OnSTIQuoteRqst { add { Provider.OnSTIQuoteRqst += value; } remove { Provider.OnSTIQuoteRqst -= value; } }
+        event _ISTIQuoteEvents_OnSTIGreeksUpdateEventHandler _ISTIQuoteEvents_Event.OnSTIGreeksUpdate { add { Provider.OnSTIGreeksUpdate += value; } remove { Provider.OnSTIGreeksUpdate -= value; } }
+        event _ISTIQuoteEvents_OnSTINewsUpdateEventHandler _ISTIQuoteEvents_Event.OnSTINewsUpdate { add { Provider.OnSTINewsUpdate += value; } remove { Provider.OnSTINewsUpdate -= value; } }
+        event _ISTIQuoteEvents_OnSTIQuoteUpdateXMLEventHandler _ISTIQuoteEvents_Event.OnSTIQuoteUpdateXML { add { Provider.OnSTIQuoteUpdateXML += value; } remove { Provider.OnSTIQuoteUpdateXML -= value; } }
+        event _ISTIQuoteEvents_OnSTIQuoteSnapXMLEventHandler _ISTIQuoteEvents_Event.OnSTIQuoteSnapXML { add { Provider.OnSTIQuoteSnapXML += value; } remove { Provider.OnSTIQuoteSnapXML -= value; } }
+        event _ISTIQuoteEvents_OnSTIQuoteRqstXMLEventHandler _ISTIQuoteEvents_Event.OnSTIQuoteRqstXML { add { Provider.OnSTIQuoteRqstXML += value; } remove { Provider.OnSTIQuoteRqstXML -= value; } }
+        event _ISTIQuoteEvents_OnSTIGreeksUpdateXMLEventHandler _ISTIQuoteEvents_Event.OnSTIGreeksUpdateXML { add { Provider.OnSTIGreeksUpdateXML += value; } remove { Provider.OnSTIGreeksUpdateXML -= value; } }
+        event _ISTIQuoteEvents_OnSTINewsUpdateXMLEventHandler _ISTIQuoteEvents_Event.OnSTINewsUpdateXML { add { Provider.OnSTINewsUpdateXML += value; } remove { Provider.OnSTINewsUpdateXML -= value; } }
+        event _ISTIQuoteEvents_OnSTIL2UpdateEventHandler _ISTIQuoteEvents_Event.OnSTIL2Update { add { Provider.OnSTIL2Update += value; } remove { Provider.OnSTIL2Update -= value; } }
+        event _ISTIQuoteEvents_OnSTIL2UpdateXMLEventHandler _ISTIQuoteEvents_Event.OnSTIL2UpdateXML { add { Provider.OnSTIL2UpdateXML += value; } remove { Provider.OnSTIL2UpdateXML -= value; } }
+        event _ISTIQuoteEvents_OnSTIL2ReplyEventHandler _ISTIQuoteEvents_Event.OnSTIL2Reply { add { Provider.OnSTIL2Reply += value; } remove { Provider.OnSTIL2Reply -= value; } }
+        event _ISTIQuoteEvents_OnSTIL2ReplyXMLEventHandler _ISTIQuoteEvents_Event.OnSTIL2ReplyXML { add { Provider.OnSTIL2ReplyXML += value; } remove { Provider.OnSTIL2ReplyXML -= value; } }
+        event _ISTIQuoteEvents_OnSTIScannerUpdateEventHandler _ISTIQuoteEvents_Event.OnSTIScannerUpdate { add { Provider.OnSTIScannerUpdate += value; } remove { Provider.OnSTIScannerUpdate -= value; } }
+        event _ISTIQuoteEvents_OnSTIScannerUpdateXMLEventHandler _ISTIQuoteEvents_Event.OnSTIScannerUpdateXML { add { Provider.OnSTIScannerUpdateXML += value; } remove { Provider.OnSTIScannerUpdateXML -= value; } }
     }
 }
