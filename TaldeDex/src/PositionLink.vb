@@ -209,7 +209,7 @@ Public Class PositionLink
     ''' OnClosed close the settings form without saving it.
     ''' </summary>
     Private Sub PositionLink_Closing(ByVal sender As Object, ByVal e As CancelEventArgs) Handles Me.Closing
-        Dim msgboxResponse As Integer
+        Dim msgboxResponse As MsgBoxResult
 
         'If formNewPositionSettings is loaded, inform user that their settings will not be saved if they close userform
         If Lookup(cCurrentForms, "formNewPositionSettings", formNewPositionSettings) Then

@@ -19,7 +19,7 @@ Public Class Host
     ''' <summary>
     ''' Where the add-in keeps its settings: App_Path() (the domain's BaseDirectory) followed by the
     ''' name. That is beside the dll when BaseDirectory ends in a separator, as in the example host;
-    ''' in the xunit runner's domain it does not, and the file lands beside the folder (reported).
+    ''' in the xunit runner's domain it does not, and the file lands beside the folder.
     ''' </summary>
     Public Shared ReadOnly IniPath As String = AppDomain.CurrentDomain.BaseDirectory & "$TaldeDex.ini"
     Shared ReadOnly RtdGlobal As System.Type = GetType(Connect).Assembly.GetType("TaldeDex.RtdGlobal", True)
@@ -228,7 +228,7 @@ Public Class Host
     ''' <summary>
     ''' Switches RTD on through the menu if it is off. The add-in keeps its "registered for MDX" and
     ''' "registered for positions" flags when it drops the platform objects (Disable RTD, shutdown),
-    ''' so new objects would never be registered (reported); they are cleared here, as a fresh
+    ''' so new objects would never be registered; they are cleared here, as a fresh
     ''' session has them, so that the tests do not depend on their order.
     ''' </summary>
     Public Sub EnableRtd()

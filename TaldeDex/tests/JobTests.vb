@@ -1,7 +1,7 @@
 ''' <summary>
-''' One test per job of the add-in (shared/PLAN.md, jobs 1-12), each through the menu, the sheet
-''' and the platform as a user and the platform drive them. Each uses its own symbols, accounts and
-''' sheets, and leaves RTD on and the dialogs closed.
+''' One test per job of the add-in, each through the menu, the sheet and the platform as a user and
+''' the platform drive them. Each uses its own symbols, accounts and sheets, and leaves RTD on and
+''' the dialogs closed.
 ''' </summary>
 <Collection("Excel")>
 Public Class JobTests
@@ -12,7 +12,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub Job01_LoadBuildsTheMenuUnderTheTitleDropsTheOneLeftUnderThePreviousTitleAndUnloadSavesEverySetting()
+    Public Sub LoadBuildsTheMenuUnderTheTitleDropsTheOneLeftUnderThePreviousTitleAndUnloadSavesEverySetting()
         Assert.Equal(Host.MenuState(False), h.MenuAtLoad)   ' and no "Old TaldeDex" popup
 
         IO.File.Delete(Host.IniPath)
@@ -26,7 +26,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub Job02_EnableRtdAndDisableRtdToggleTheMenuAndAFailedConnectionShowsTheErrorOncePerSession()
+    Public Sub EnableRtdAndDisableRtdToggleTheMenuAndAFailedConnectionShowsTheErrorOncePerSession()
         h.EnableRtd()
         Assert.Equal(Host.MenuState(True), h.Run(Function() h.MenuLines()))
         h.Click("Disable RTD")
@@ -47,7 +47,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub Job03_QuoteFormulaWaitsThenShowsTheQuoteThenItsUpdatesOnTheThrottleOrAtOnceAndTheIndicatorMessages()
+    Public Sub QuoteFormulaWaitsThenShowsTheQuoteThenItsUpdatesOnTheThrottleOrAtOnceAndTheIndicatorMessages()
         Dim ws = h.NewSheet("Quotes3")
         h.Put(ws, "A1", Host.QuoteRtd("Q3A", "*", "fLastPrice"))
         Assert.Equal("Waiting...", h.Text(ws, "A1"))
@@ -106,7 +106,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub Job04_PositionFormulaShowsThePositionItsProfitFromTheQuotesAndItsUpdates()
+    Public Sub PositionFormulaShowsThePositionItsProfitFromTheQuotesAndItsUpdates()
         h.Run(Sub() STIPlatform.SetPosition("ACC4", "P4A", "E", "nSharesBot=150", "nSharesSld=50", "nTicketsBot=3",
                                              "nTicketsSld=1", "fPositionCost=-5000", "fReal=25"))
         Dim ws = h.NewSheet("Positions4")
@@ -140,7 +140,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub Job05_QuoteLinkWritesAQuoteRowPerSymbolOfTheRangeUnderTheHeadersAndKeepsTheChoices()
+    Public Sub QuoteLinkWritesAQuoteRowPerSymbolOfTheRangeUnderTheHeadersAndKeepsTheChoices()
         h.EnableRtd()
         Dim ws = h.NewSheet("QuoteLink5")
         h.Put(ws, "A1", "QLA")
@@ -190,7 +190,7 @@ Public Class JobTests
     <InlineData("PositionLink", "textboxPositionLinkCellRange", "D5:D9", "$D$5:$D$9")>
     <InlineData("PositionLink", "textboxPositionLinkPasteCell", "D5:D9", "$D$5")>
     <InlineData("NewPositionSettings", "textboxCustomCell", "E7:F8", "$E$7")>
-    Public Sub Job05_PickingCellsInTheSheetWhileABoxHasTheFocusFillsTheBox(dialog As String, box As String, picked As String, expected As String)
+    Public Sub PickingCellsInTheSheetWhileABoxHasTheFocusFillsTheBox(dialog As String, box As String, picked As String, expected As String)
         Dim ws = h.NewSheet("Pick " & box)
         Dim f As Form = h.OpenDialog(dialog), field = Host.Ctl(Of TextBox)(f, box)
         h.Run(Sub()
@@ -215,7 +215,7 @@ Public Class JobTests
     <InlineData("Symbol & Account", "SA")>
     <InlineData("Symbol Only", "SO")>
     <InlineData("Account Only", "AO")>
-    Public Sub Job06_PositionLinkWritesARowPerPositionUnderTheHeaders(mode As String, tag As String)
+    Public Sub PositionLinkWritesARowPerPositionUnderTheHeaders(mode As String, tag As String)
         Dim account = "ACC6" & tag, stock = "PL" & tag & "S", opt = "PL" & tag & "O"
         h.Run(Sub()
                   STIPlatform.SetPosition(account, stock, "E", "nSharesBot=10")
@@ -253,7 +253,7 @@ Public Class JobTests
     <InlineData("radioInsertCustom", "A4", True, 4, "A5", "IC")>
     <InlineData("radioPasteCustom", "A4", True, 4, "", "PC")>
     <InlineData("radioInsertLast", "", False, 0, "A4", "NO")>
-    Public Sub Job07_ANewPositionIsWrittenWhereNewPositionSettingsSayWhenAddNewIsOn(placement As String, custom As String, addNew As Boolean, row As Integer, keptAt As String, tag As String)
+    Public Sub ANewPositionIsWrittenWhereNewPositionSettingsSayWhenAddNewIsOn(placement As String, custom As String, addNew As Boolean, row As Integer, keptAt As String, tag As String)
         Dim account = "ACC7" & tag, symbol = "NEW" & tag
         Dim ws = h.NewSheet("NewPositions7" & tag)
         h.Put(ws, "H1", account)
@@ -284,7 +284,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub Job08_TextDroppedIntoACellWritesQuoteRowsForSymbolsAndPositionRowsForSymbolsWithAccounts()
+    Public Sub TextDroppedIntoACellWritesQuoteRowsForSymbolsAndPositionRowsForSymbolsWithAccounts()
         h.SetDragDrop({"Symbol", "Last Price"}, True, {"Symbol", "Account", "Pos"}, True)
         Dim f As Form = h.OpenDialog("DragDropSettings")
         Assert.Equal({"Symbol", "Last Price", "Symbol", "Account", "Pos", "True", "True"}, h.Run(Function() _
@@ -305,7 +305,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub Job09_RtdSettingsShowTheIntervalAndApplyOkAndRestoreDefaultSetIt()
+    Public Sub RtdSettingsShowTheIntervalAndApplyOkAndRestoreDefaultSetIt()
         Dim f As Form = h.OpenDialog("Settings"), box = Host.Ctl(Of TextBox)(f, "textboxThrottle")
         Dim interval = Function() h.Run(Function() h.App.RTD.ThrottleInterval)
         Try
@@ -326,7 +326,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub Job10_AboutShowsTheAddInsNameAndPictureOnceUntilClosed()
+    Public Sub AboutShowsTheAddInsNameAndPictureOnceUntilClosed()
         Dim about As Form = h.OpenDialog("About")
         Assert.Equal({"About IXVATO Excel RTD Add-in", "IXVATO Excel RTD Link Version 12.17", "True"}, h.Run(Function() _
             {about.Text, Host.Ctl(Of Label)(about, "Label1").Text, CStr(Host.Ctl(Of PictureBox)(about, "PictureBox1").Image IsNot Nothing)}))
@@ -340,7 +340,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub Job11_PlatformShutdownTurnsTheMenuBackToEnableRtdAndReleasesThePlatformObjects()
+    Public Sub PlatformShutdownTurnsTheMenuBackToEnableRtdAndReleasesThePlatformObjects()
         h.EnableRtd()
         Dim quote = CType(Host.Global("STIQuote"), STIObject), position = CType(Host.Global("STIPosition"), STIObject)
         Assert.NotEqual(0, quote.SinkCount(GetType(_ISTIQuoteEvents)))
@@ -357,7 +357,7 @@ Public Class JobTests
     End Sub
 
     <Fact>
-    Public Sub Job12_FormulasGoToTheActiveSheetOfTheActiveWorkbook()
+    Public Sub FormulasGoToTheActiveSheetOfTheActiveWorkbook()
         h.SetDragDrop({"Symbol", "Last Price"}, False, {"Symbol"}, False)
         Dim first = h.NewSheet("Active12a"), second = h.NewSheet("Active12b")
         h.Run(Sub() first.Activate())
