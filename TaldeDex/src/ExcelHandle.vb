@@ -801,7 +801,7 @@ Public Class ExcelHandle
             RtdGlobal.formPositionLink.textboxPositionLinkPasteCell.Text = m_ExcelApp.ActiveCell.Address
 
             ' now handle the positionlink new position part
-        ElseIf m_bNewPosSetingsCustomCellFocus And m_strFormThatLostFocus = "formNewPositionSettings" Then
+        ElseIf m_bNewPosSettingsCustomCellFocus And m_strFormThatLostFocus = "formNewPositionSettings" Then
             RtdGlobal.formNewPositionSettings.textboxCustomCell.Text = m_ExcelApp.ActiveCell.Address
         End If
 
@@ -984,12 +984,12 @@ Public Class ExcelHandle
         End Set
     End Property
 
-    Public Property bNewPosSetingsCustomCellFocus() As Boolean
+    Public Property bNewPosSettingsCustomCellFocus() As Boolean
         Get
-            Return m_bNewPosSetingsCustomCellFocus
+            Return m_bNewPosSettingsCustomCellFocus
         End Get
         Set(ByVal Value As Boolean)
-            m_bNewPosSetingsCustomCellFocus = Value
+            m_bNewPosSettingsCustomCellFocus = Value
         End Set
     End Property
 
@@ -1015,7 +1015,7 @@ Public Class ExcelHandle
     Private m_bQuoteLinkPasteCellFocus As Boolean
     Private m_bPositionLinkCellRangeFocus As Boolean
     Private m_bPositionLinkPasteCellFocus As Boolean
-    Private m_bNewPosSetingsCustomCellFocus As Boolean
+    Private m_bNewPosSettingsCustomCellFocus As Boolean
     Private m_bGotAllPositions As Boolean
 
 End Class

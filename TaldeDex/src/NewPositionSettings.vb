@@ -88,7 +88,7 @@ Public Class NewPositionSettings
     End Sub
 
     Private Sub textboxCustomCell_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles textboxCustomCell.GotFocus
-        RtdGlobal.ExcelHandle.bNewPosSetingsCustomCellFocus = True
+        RtdGlobal.ExcelHandle.bNewPosSettingsCustomCellFocus = True
     End Sub
 
     Private Sub textboxCustomCell_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles textboxCustomCell.LostFocus
@@ -96,7 +96,7 @@ Public Class NewPositionSettings
         ' flag stays True; only a focus move inside the form clears it. This relies on Deactivate
         ' running before LostFocus.
         If RtdGlobal.ExcelHandle.strFormThatLostFocus <> "formNewPositionSettings" Then
-            RtdGlobal.ExcelHandle.bNewPosSetingsCustomCellFocus = False
+            RtdGlobal.ExcelHandle.bNewPosSettingsCustomCellFocus = False
         End If
     End Sub
 

@@ -458,22 +458,19 @@ Imports System.Runtime.InteropServices
         ' names.
         If bIndicators Then
             strKey = updstructure.bstrSymbol & ".*"
-            Dim fTmp1 As Double = updstructure.fIndicatorHigh
-            Dim fTmp2 As Double = updstructure.fIndicatorLow
-
             ' These maps are keyed by the bare symbol, and SetAt replaces the old value. They are
             ' already updated when OnQuoteUpdate runs.
-            SetAt(cIndHighMap, updstructure.bstrSymbol, fTmp1)
-            SetAt(cIndLowMap, updstructure.bstrSymbol, fTmp2)
+            SetAt(cIndHighMap, updstructure.bstrSymbol, updstructure.fIndicatorHigh)
+            SetAt(cIndLowMap, updstructure.bstrSymbol, updstructure.fIndicatorLow)
             SetAt(cMDXSymbols, updstructure.bstrSymbol, updstructure.bstrSymbol)
         End If
 
         Dim bImbalance As Boolean = (updstructure.nMdxMsgType = 1) Or (updstructure.nMdxMsgType = 2)
         If bImbalance Then
             strKey = updstructure.bstrSymbol & ".*"
-            Dim dTmp As Double = updstructure.nImbalance
+            Dim dImbalance As Double = updstructure.nImbalance
 
-            SetAt(cImbalanceMap, updstructure.bstrSymbol, dTmp)
+            SetAt(cImbalanceMap, updstructure.bstrSymbol, dImbalance)
             SetAt(cMDXSymbols, updstructure.bstrSymbol, updstructure.bstrSymbol)
         End If
 
